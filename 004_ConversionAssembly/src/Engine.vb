@@ -60,4 +60,8 @@ Public Class Engine
 				Return New UnicodeWithType ( index, independentType )
 		End If
 	End Function
+
+	Public Function getUnicode (c As Char) As UnicodeWithType
+		Return getUnicode (AscW(c))
+	End Function
 End Class

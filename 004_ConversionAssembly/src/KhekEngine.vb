@@ -86,7 +86,7 @@ Public Class KhekEngine
         End Select
     End Sub
 
-    Private Sub catchIndependentScriptCase(ByVal khmerUni As UnicodeWithType, ByRef khmerArray As Collection, ByVal str As String, ByVal i As Long)
+    Private Sub catchIndependentScriptCase(ByVal khmerUni As UnicodeWithType, ByRef khmerArray As Collection, ByVal str As String, ByRef i As Long)
         Dim prevUni As UnicodeWithType
 
 
@@ -265,11 +265,11 @@ NotBlank:
                                     i += 1
                                     next3Uni = eng.getUnicode(str(i))
 
-                                    If ((next2Uni.type = KhmerScriptSet.EAST_SUBSCRIPT) _
-                                        Or (next2Uni.type = KhmerScriptSet.SOUTH_SUBSCRIPT) _
-                                        Or (next2Uni.type = KhmerScriptSet.EAST_VOWEL) _
-                                        Or (next2Uni.type = KhmerScriptSet.SOUTH_VOWEL) _
-                                        Or (next2Uni.type = KhmerScriptSet.NORTH_VOWEL)) Then
+                                    If ((next3Uni.type = KhmerScriptSet.EAST_SUBSCRIPT) _
+                                        Or (next3Uni.type = KhmerScriptSet.SOUTH_SUBSCRIPT) _
+                                        Or (next3Uni.type = KhmerScriptSet.EAST_VOWEL) _
+                                        Or (next3Uni.type = KhmerScriptSet.SOUTH_VOWEL) _
+                                        Or (next3Uni.type = KhmerScriptSet.NORTH_VOWEL)) Then
 
                                         ' Leaves i on the SRAK_AA, so the loop resumes at the
                                         ' NIKAHIT. Subtracting 3 returns to PO.
