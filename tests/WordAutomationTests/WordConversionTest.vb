@@ -1,0 +1,107 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Word = Microsoft.Office.Interop.Word
+
+''' <summary>
+''' Converts a stand-in Word document opened from a file, as the program does: the form offers the
+''' document that the stand-in Word has open, and Convert saves and converts the copy.
+''' </summary>
+Public Class WordConversionTest
+    Private Const Source As String =
+        "<html><body>" &
+        "<div class=""header""><p><span style=""font-family:'Limon S1'; font-size:20pt"">éf¶</span></p></div>" &
+        "<p><span style=""font-family:'Limon S1'; font-size:20pt"">éf¶ExqñaMkMeNIt</span>" &
+        "<span style=""font-family:Arial; font-size:12pt""> </span>" &
+        "<span style=""font-family:'ABC-TEXT-05'; font-size:20pt"">á</span>" &
+        "<span style=""font-family:Arial; font-size:12pt""> </span>" &
+        "<span style=""font-family:'Khek Anlongvill'; font-size:20pt"">kS</span>" &
+        "<sup style=""font-family:'Limon S1'; font-size:10pt"">´</sup>" &
+        "<span class=""comment""><span style=""font-family:'Limon S1'; font-size:20pt"">´</span></span>" &
+        "<span class=""footnote""><span style=""font-family:'ABC-TEXT-05'; font-size:10pt"">á</span></span></p>" &
+        "<div class=""shape""><p><span style=""font-family:'Khek Anlongvill'; font-size:20pt"">kS</span></p></div>" &
+        "</body></html>"
+
+    ''' <summary>
+    ''' Shows the form, runs the action and answers every message box that it raises with its
+    ''' default button; returns the captions of the boxes.
+    ''' </summary>
+    Friend Shared Sub RunForm(form As Form, action As Action)
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Dim answer As New Timer() With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If f IsNot form AndAlso f.Modal Then f.Close() : Exit For
+                                    Next
+                                End Sub
+        answer.Start()
+        form.Show()
+        action()
+        answer.Stop()
+    End Sub
+
+    Friend Shared Function Click(form As Form, name As String) As Control
+        Dim c As Control = form.Controls.Find(name, True)(0)
+        CType(c, Button).PerformClick()
+        Return c
+    End Function
+
+    Private Shared Sub AssertRun(r As Word.Range, text As String, font As String, size As Single)
+        Assert.Equal(text, r.Text)
+        Assert.Equal(font, r.Font.Name)
+        Assert.Equal(size, r.Font.Size)
+    End Sub
+
+    ''' <summary>
+    ''' Converts the document through the form, with the stand-in Word holding it open, and opens
+    ''' the converted copy.
+    ''' </summary>
+    Private Shared Function ConvertOpenDocument(html As String) As Word.Document
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim src As String = Path.Combine(dir, "letter.html")
+        File.WriteAllText(src, html)
+        Environment.SetEnvironmentVariable("OFFICE_STANDIN_WORD", src)
+        Try
+            Dim form As New WordAutomation.Form1()
+            RunForm(form, Sub() Click(form, "btnConvert"))
+        Finally
+            Environment.SetEnvironmentVariable("OFFICE_STANDIN_WORD", Nothing)
+        End Try
+        Assert.Equal(html, File.ReadAllText(src))
+        Return New Word.Application().Documents.Open(Path.Combine(dir, "letter(Unicode).html"))
+    End Function
+
+    <Fact>
+    Public Sub ConvertSavesAConvertedCopyAndLeavesTheSource()
+        Dim doc As Word.Document = ConvertOpenDocument(Source)
+        AssertRun(doc.Range(0, 16), "ថ្ងៃខែឆ្នាំកំណើត", "Khmer Kep", 10)
+        AssertRun(doc.Range(17, 19), "បា", "Khmer Kep", 12)
+        AssertRun(doc.Range(20, 23), "កាំ", "Khmer Kep", 20)
+        AssertRun(doc.Range(23, 28), "ខ្ញុំ", "Khmer Kep", 5)
+        Assert.Equal(-1, doc.Range(23, 28).Font.Superscript)
+        AssertRun(doc.Comments(1).Range, "ខ្ញុំ", "Khmer Kep", 10)
+        AssertRun(doc.Footnotes(1).Range, "បា", "Khmer Kep", 6)
+        AssertRun(doc.Sections(1).Headers(1).Range.Characters(1), "ថ", "Khmer Kep", 10)
+        Assert.Equal("ថ្ងៃ" & vbCr, doc.Sections(1).Headers(1).Range.Text)
+        Assert.Equal("កាំ" & vbCr, doc.Shapes(1).TextFrame.TextRange.Text)
+    End Sub
+
+    <Fact>
+    Public Sub LinksGetKhmerKepSpacesAndWordArtTakesTheUnicodeFont()
+        Dim doc As Word.Document = ConvertOpenDocument(
+            "<html><body><p><a href=""http://example.org/""><span style=""font-family:'Limon S1'; font-size:20pt"">´</span></a>" &
+            "<span class=""wordart"" style=""font-family:'ABC-TEXT-05'; font-size:30pt"">á</span></p>" &
+            "<p style=""font-family:'Limon S1'; font-size:20pt""><span style=""font-family:'Limon S1'; font-size:20pt"">´</span></p>" &
+            "<div class=""wordart"" style=""font-family:'Khek Anlongvill'; font-size:30pt"">kS</div></body></html>")
+
+        Dim link As Word.Range = doc.Hyperlinks(1).Range
+        Assert.Equal(" ខ្ញុំ ", link.Text)
+        Assert.Equal("Khmer Kep", link.Font.Name)
+        Dim wordArt As Word.InlineShape = doc.InlineShapes(1)
+        Assert.Equal(link.End, wordArt.Range.Start)
+        Assert.Equal({"បា", "Khmer Kep", "18"}, {wordArt.TextEffect.Text, wordArt.TextEffect.FontName, CStr(wordArt.TextEffect.FontSize)})
+        AssertRun(doc.Range(wordArt.Range.End + 1, doc.Content.End), "ខ្ញុំ" & vbCr, "Khmer Kep", 10)
+        Dim shape As Word.TextEffect = doc.Shapes(1).TextEffect
+        Assert.Equal({"កាំ", "Khmer Kep", "30"}, {shape.Text, shape.FontName, CStr(shape.FontSize)})
+    End Sub
+End Class
