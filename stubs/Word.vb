@@ -534,9 +534,16 @@ Namespace Microsoft.Office.Interop.Word
             r.StoryOf.OnChange()
         End Sub
 
-        Private Shared Function Flag(v As Boolean) As Integer
-            Return If(v, -1, 0)
+        ''' <summary>
+        ''' A flag reads as -1 (True) or 0; setting 9999999 leaves it as it is.
+        ''' </summary>
+        Private Function ReadFlag(pick As Func(Of TextChar, Boolean)) As Integer
+            Return Read(Function(c) If(pick(c), -1, 0), Undefined)
         End Function
+
+        Private Sub SetFlag(value As Integer, change As Action(Of TextChar, Boolean))
+            If value <> Undefined Then Apply(Sub(c) change(c, value <> 0))
+        End Sub
 
         Public Property Name As String
             Get
@@ -567,19 +574,19 @@ Namespace Microsoft.Office.Interop.Word
 
         Public Property Bold As Integer
             Get
-                Return Read(Function(c) Flag(c.Bold), Undefined)
+                Return ReadFlag(Function(c) c.Bold)
             End Get
             Set(value As Integer)
-                If value <> Undefined Then Apply(Sub(c) c.Bold = (value <> 0))
+                SetFlag(value, Sub(c, v) c.Bold = v)
             End Set
         End Property
 
         Public Property Italic As Integer
             Get
-                Return Read(Function(c) Flag(c.Italic), Undefined)
+                Return ReadFlag(Function(c) c.Italic)
             End Get
             Set(value As Integer)
-                If value <> Undefined Then Apply(Sub(c) c.Italic = (value <> 0))
+                SetFlag(value, Sub(c, v) c.Italic = v)
             End Set
         End Property
 
@@ -603,19 +610,19 @@ Namespace Microsoft.Office.Interop.Word
 
         Public Property Superscript As Integer
             Get
-                Return Read(Function(c) Flag(c.Superscript), Undefined)
+                Return ReadFlag(Function(c) c.Superscript)
             End Get
             Set(value As Integer)
-                If value <> Undefined Then Apply(Sub(c) c.Superscript = (value <> 0))
+                SetFlag(value, Sub(c, v) c.Superscript = v)
             End Set
         End Property
 
         Public Property Subscript As Integer
             Get
-                Return Read(Function(c) Flag(c.Subscript), Undefined)
+                Return ReadFlag(Function(c) c.Subscript)
             End Get
             Set(value As Integer)
-                If value <> Undefined Then Apply(Sub(c) c.Subscript = (value <> 0))
+                SetFlag(value, Sub(c, v) c.Subscript = v)
             End Set
         End Property
     End Class
@@ -668,7 +675,10 @@ Namespace Microsoft.Office.Interop.Word
         End Function
     End Class
 
-    Public Class Comment
+    ''' <summary>
+    ''' A comment or a footnote: its own text, and its mark in the body.
+    ''' </summary>
+    Public MustInherit Class Note
         Public ReadOnly Property Range As Range
         Public ReadOnly Property Reference As Range
 
@@ -678,13 +688,19 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
     End Class
 
-    Public Class Footnote
-        Public ReadOnly Property Range As Range
-        Public ReadOnly Property Reference As Range
+    Public Class Comment
+        Inherits Note
 
         Friend Sub New(range As Range, reference As Range)
-            Me.Range = range
-            Me.Reference = reference
+            MyBase.New(range, reference)
+        End Sub
+    End Class
+
+    Public Class Footnote
+        Inherits Note
+
+        Friend Sub New(range As Range, reference As Range)
+            MyBase.New(range, reference)
         End Sub
     End Class
 
