@@ -58,25 +58,12 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Documents
-        Implements IEnumerable
-        Friend ReadOnly List As New List(Of Document)
+        Inherits Items(Of Document)
         Private ReadOnly app As Application
 
         Friend Sub New(app As Application)
             Me.app = app
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Integer) As Document
-            Get
-                Return List(index - 1)
-            End Get
-        End Property
 
         Public Function Open(FileName As Object, Optional ConfirmConversions As Object = Nothing, Optional [ReadOnly] As Object = Nothing) As Document
             Dim doc As New Document(app)
@@ -84,10 +71,6 @@ Namespace Microsoft.Office.Interop.Word
             List.Add(doc)
             app.Active = doc
             Return doc
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New List(Of Document)(List).GetEnumerator()
         End Function
     End Class
 
@@ -195,7 +178,8 @@ Namespace Microsoft.Office.Interop.Word
                 ElseIf cls.Contains(" wordart ") Then
                     Shapes.List.Add(New Shape(Nothing, New TextEffect(el, base)))
                 ElseIf cls.Contains(" shape ") Then
-                    Shapes.List.Add(New Shape(New TextFrame(New Range(Me, ReadParagraphs(el, base), 0, 0)), Nothing))
+                    Dim st As Story = ReadParagraphs(el, base)
+                    Shapes.List.Add(New Shape(New TextFrame(New Range(Me, st, 0, st.Chars.Count)), Nothing))
                 End If
             Next
             Saved = True
@@ -780,7 +764,6 @@ Namespace Microsoft.Office.Interop.Word
         Public ReadOnly Property TextRange As Range
 
         Friend Sub New(r As Range)
-            r.SetRange(0, r.StoryOf.Chars.Count)
             TextRange = r
         End Sub
 
