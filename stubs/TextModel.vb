@@ -30,6 +30,30 @@ Namespace OfficeStandIn
     End Class
 
     ''' <summary>
+    ''' A 1-based collection, as the Office collections are.
+    ''' </summary>
+    Public Class Items(Of T)
+        Implements IEnumerable
+        Friend ReadOnly List As New List(Of T)
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return List.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(index As Integer) As T
+            Get
+                Return List(index - 1)
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return List.GetEnumerator()
+        End Function
+    End Class
+
+    ''' <summary>
     ''' Anchored spans (a hyperlink, a comment mark) move with the edits made before them: text put
     ''' in at a span's start or end joins the span, but not a mark's.
     ''' </summary>
@@ -137,6 +161,22 @@ Namespace OfficeStandIn
             Next
             Return f
         End Function
+
+        ''' <summary>
+        ''' Appends the text inside node to the story, each character formatted by the elements
+        ''' around it; white space that holds a line break only lays out the file.
+        ''' </summary>
+        Public Sub ReadRuns(node As XmlNode, st As Story, f As TextChar)
+            For Each n As XmlNode In node.ChildNodes
+                If TypeOf n Is XmlElement Then
+                    ReadRuns(n, st, Styled(CType(n, XmlElement), f))
+                ElseIf TypeOf n Is XmlCharacterData AndAlso Not TypeOf n Is XmlComment AndAlso Not (n.Value.Trim() = "" AndAlso n.Value.Contains(vbLf)) Then
+                    For Each ch As Char In n.Value
+                        st.Chars.Add(f.CopyWith(ch))
+                    Next
+                End If
+            Next
+        End Sub
 
         Public Function Style(f As TextChar) As String
             Dim s As String = String.Format(Globalization.CultureInfo.InvariantCulture, "font-family:'{0}'; font-size:{1}pt", f.FontName, f.Size)

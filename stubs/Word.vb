@@ -347,30 +347,6 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
     End Class
 
-    ''' <summary>
-    ''' A 1-based collection, as the Office collections are.
-    ''' </summary>
-    Public Class Items(Of T)
-        Implements IEnumerable
-        Friend ReadOnly List As New List(Of T)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(index As Integer) As T
-            Get
-                Return List(index - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
-    End Class
-
     Public Class Range
         Private ReadOnly doc As Document
         Friend ReadOnly StoryOf As Story

@@ -173,7 +173,7 @@ Module funcshape
                                     Else
                                         ita = False
                                     End If
-                                    If .Shape.TextFrame.Characters(start, en).Font.Underline = -4142 Then
+                                    If .Shape.TextFrame.Characters(start, en).Font.Underline = 2 Then
                                         und = True
                                     Else
                                         und = False
@@ -430,7 +430,7 @@ Module funcshape
                             Else
                                 ita = False
                             End If
-                            If .TextFrame.Characters.Font.Underline = 2 Or .TextFrame.Characters.Font.Underline = -4142 Then
+                            If .TextFrame.Characters.Font.Underline = 2 Then
                                 und = True
                             Else
                                 und = False
@@ -466,7 +466,7 @@ Module funcshape
                                 Else
                                     ita = False
                                 End If
-                                If .TextFrame.Characters(start, en).Font.Underline = 2 Or .TextFrame.Characters(start, en).Font.Underline = -4142 Then
+                                If .TextFrame.Characters(start, en).Font.Underline = 2 Then
                                     und = True
                                 Else
                                     und = False

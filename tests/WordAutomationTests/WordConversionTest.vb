@@ -1,5 +1,3 @@
-Imports System.IO
-Imports System.Windows.Forms
 Imports Word = Microsoft.Office.Interop.Word
 
 ''' <summary>
@@ -21,30 +19,6 @@ Public Class WordConversionTest
         "<div class=""shape""><p><span style=""font-family:'Khek Anlongvill'; font-size:20pt"">kS</span></p></div>" &
         "</body></html>"
 
-    ''' <summary>
-    ''' Shows the form, runs the action and answers every message box that it raises with its
-    ''' default button; returns the captions of the boxes.
-    ''' </summary>
-    Friend Shared Sub RunForm(form As Form, action As Action)
-        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
-        Dim answer As New Timer() With {.Interval = 200}
-        AddHandler answer.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms
-                                        If f IsNot form AndAlso f.Modal Then f.Close() : Exit For
-                                    Next
-                                End Sub
-        answer.Start()
-        form.Show()
-        action()
-        answer.Stop()
-    End Sub
-
-    Friend Shared Function Click(form As Form, name As String) As Control
-        Dim c As Control = form.Controls.Find(name, True)(0)
-        CType(c, Button).PerformClick()
-        Return c
-    End Function
-
     Private Shared Sub AssertRun(r As Word.Range, text As String, font As String, size As Single)
         Assert.Equal(text, r.Text)
         Assert.Equal(font, r.Font.Name)
@@ -56,19 +30,7 @@ Public Class WordConversionTest
     ''' the converted copy.
     ''' </summary>
     Private Shared Function ConvertOpenDocument(html As String) As Word.Document
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(dir)
-        Dim src As String = Path.Combine(dir, "letter.html")
-        File.WriteAllText(src, html)
-        Environment.SetEnvironmentVariable("OFFICE_STANDIN_WORD", src)
-        Try
-            Dim form As New WordAutomation.Form1()
-            RunForm(form, Sub() Click(form, "btnConvert"))
-        Finally
-            Environment.SetEnvironmentVariable("OFFICE_STANDIN_WORD", Nothing)
-        End Try
-        Assert.Equal(html, File.ReadAllText(src))
-        Return New Word.Application().Documents.Open(Path.Combine(dir, "letter(Unicode).html"))
+        Return New Word.Application().Documents.Open(ConvertOpenFile("OFFICE_STANDIN_WORD", "letter.html", html, Function() New WordAutomation.Form1()))
     End Function
 
     <Fact>

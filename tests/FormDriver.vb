@@ -1,0 +1,52 @@
+Imports System.IO
+Imports System.Windows.Forms
+
+''' <summary>
+''' Drives a converter's form as a user would: shared by the tests of the Office converters.
+''' </summary>
+Friend Module FormDriver
+    ''' <summary>
+    ''' Shows the form, runs the action and answers every message box that it raises by closing
+    ''' it.
+    ''' </summary>
+    Friend Sub RunForm(form As Form, action As Action)
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Dim answer As New Timer() With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If f IsNot form AndAlso f.Modal Then f.Close() : Exit For
+                                    Next
+                                End Sub
+        answer.Start()
+        form.Show()
+        action()
+        answer.Stop()
+    End Sub
+
+    Friend Function Click(form As Form, name As String) As Control
+        Dim c As Control = form.Controls.Find(name, True)(0)
+        CType(c, Button).PerformClick()
+        Return c
+    End Function
+
+    ''' <summary>
+    ''' Writes the source into a new folder, lets the stand-in application that the variable names
+    ''' hold it open, converts it with the form's Convert button and checks that the source is
+    ''' unchanged; returns the path of the converted copy, "name(Unicode).ext".
+    ''' </summary>
+    Friend Function ConvertOpenFile(variable As String, name As String, source As String, newForm As Func(Of Form)) As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim src As String = Path.Combine(dir, name)
+        File.WriteAllText(src, source)
+        Environment.SetEnvironmentVariable(variable, src)
+        Try
+            Dim form As Form = newForm()
+            RunForm(form, Sub() Click(form, "btnConvert"))
+        Finally
+            Environment.SetEnvironmentVariable(variable, Nothing)
+        End Try
+        Assert.Equal(source, File.ReadAllText(src))
+        Return Path.Combine(dir, Path.GetFileNameWithoutExtension(name) & "(Unicode)" & Path.GetExtension(name))
+    End Function
+End Module
