@@ -355,7 +355,7 @@ Namespace Microsoft.Office.Interop.Excel
             Dim st As Story = StoryOf
             Dim s As Integer = If(Start Is Nothing, 0, CInt(Start) - 1)
             Dim e As Integer = If(Length Is Nothing, st.Chars.Count, s + CInt(Length))
-            Return New Characters(st, st.Clamp(s), st.Clamp(e))
+            Return New Characters(st, s, e)
         End Function
 
         ''' <summary>
@@ -444,33 +444,21 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Characters
-        Private ReadOnly st As Story
-        Private ReadOnly s, e As Integer
+        Inherits Span
 
         Friend Sub New(st As Story, s As Integer, e As Integer)
-            Me.st = st
-            Me.s = s
-            Me.e = e
+            MyBase.New(st, s, e)
         End Sub
 
         Public ReadOnly Property Count As Integer
             Get
-                Return e - s
+                Return E - S
             End Get
-        End Property
-
-        Public Property Text As String
-            Get
-                Return st.Text(s, e)
-            End Get
-            Set(value As String)
-                st.Replace(s, e, value)
-            End Set
         End Property
 
         Public ReadOnly Property Font As Font
             Get
-                Return New Font(Function() st.Chars.GetRange(s, e - s))
+                Return New Font(Function() St.Chars.GetRange(S, E - S))
             End Get
         End Property
     End Class
@@ -616,26 +604,12 @@ Namespace Microsoft.Office.Interop.Excel
         End Sub
     End Class
 
-    ''' <summary>
-    ''' The text of a WordArt shape: one font, size, bold and italic for the whole text.
-    ''' </summary>
     Public Class TextEffect
-        Friend ReadOnly Format As TextChar
-        Public Property Text As String
+        Inherits WordArt
 
         Friend Sub New(format As TextChar, text As String)
-            Me.Format = format
-            Me.Text = text
+            MyBase.New(format, text)
         End Sub
-
-        Public Property FontName As String
-            Get
-                Return Format.FontName
-            End Get
-            Set(value As String)
-                Format.FontName = value
-            End Set
-        End Property
 
         Public Property FontBold As MsoTriState
             Get

@@ -1,6 +1,6 @@
 ' Stand-in for Microsoft Office: GetObject attaches to a running stand-in application. The
 ' environment names what it has open in OFFICE_STANDIN_ and the application's name (WORD,
-' EXCEL: the path of an open document or workbook); without it, it fails as with no application
+' EXCEL, POWERPOINT: the path of an open document); without it, it fails as with no application
 ' running. Being in the global namespace, it is found before Visual Basic's own GetObject.
 Public Module OfficeStandInGetObject
     Public Function GetObject(Optional PathName As String = Nothing, Optional [Class] As String = Nothing) As Object
@@ -14,6 +14,10 @@ Public Module OfficeStandInGetObject
                 Case "excel.application"
                     Dim app As New Microsoft.Office.Interop.Excel.Application()
                     app.Workbooks.Open(path)
+                    Return app
+                Case "powerpoint.application"
+                    Dim app As New Microsoft.Office.Interop.PowerPoint.Application()
+                    app.Presentations.Open(path)
                     Return app
             End Select
         End If

@@ -54,6 +54,51 @@ Namespace OfficeStandIn
     End Class
 
     ''' <summary>
+    ''' A view on the characters of a story from S to E; setting its text replaces them.
+    ''' </summary>
+    Public MustInherit Class Span
+        Friend ReadOnly St As Story
+        Friend ReadOnly S, E As Integer
+
+        Protected Sub New(st As Story, s As Integer, e As Integer)
+            Me.St = st
+            Me.S = st.Clamp(s)
+            Me.E = st.Clamp(e)
+        End Sub
+
+        Public Property Text As String
+            Get
+                Return St.Text(S, E)
+            End Get
+            Set(value As String)
+                St.Replace(S, E, value)
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' The text of a WordArt shape: one format for the whole text.
+    ''' </summary>
+    Public Class WordArt
+        Friend ReadOnly Format As TextChar
+        Public Property Text As String
+
+        Friend Sub New(format As TextChar, text As String)
+            Me.Format = format
+            Me.Text = text
+        End Sub
+
+        Public Property FontName As String
+            Get
+                Return Format.FontName
+            End Get
+            Set(value As String)
+                Format.FontName = value
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>
     ''' Anchored spans (a hyperlink, a comment mark) move with the edits made before them: text put
     ''' in at a span's start or end joins the span, but not a mark's.
     ''' </summary>
