@@ -133,7 +133,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public ReadOnly Property GroupItems As New GroupShapes()
         Public ReadOnly Property Table As Table
         Public ReadOnly Property Diagram As Diagram
-        Public ReadOnly Property TextEffect As TextEffect
+        Public ReadOnly Property TextEffect As WordArt
 
         Friend Sub New(el As XmlElement)
             kind = el.LocalName
@@ -141,7 +141,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
                 Case "group" : GroupItems.List.AddRange(ReadAll(el))
                 Case "table" : Table = New Table(el)
                 Case "diagram" : Diagram = New Diagram(el)
-                Case "wordart" : TextEffect = New TextEffect(RunMarkup.Styled(el, New TextChar()), el.InnerText)
+                Case "wordart" : TextEffect = New WordArt(RunMarkup.Styled(el, New TextChar()), el.InnerText)
                 Case Else
                     frame = New TextFrame(New Story())
                     RunMarkup.ReadRuns(el, frame.Story, RunMarkup.Styled(el, New TextChar()))
@@ -373,100 +373,11 @@ Namespace Microsoft.Office.Interop.PowerPoint
         End Property
     End Class
 
-    ''' <summary>
-    ''' A range's font: read from its first character, set on all of them.
-    ''' </summary>
     Public Class Font
-        Private ReadOnly r As Span
+        Inherits RunFont
 
         Friend Sub New(r As Span)
-            Me.r = r
-        End Sub
-
-        Private ReadOnly Property First As TextChar
-            Get
-                Return If(r.S < r.St.Chars.Count, r.St.Chars(r.S), New TextChar())
-            End Get
-        End Property
-
-        Private Sub Apply(change As Action(Of TextChar))
-            For i As Integer = r.S To r.E - 1
-                change(r.St.Chars(i))
-            Next
-        End Sub
-
-        Private Shared Function Tri(b As Boolean) As MsoTriState
-            Return If(b, MsoTriState.msoTrue, MsoTriState.msoFalse)
-        End Function
-
-        Public Property Name As String
-            Get
-                Return First.FontName
-            End Get
-            Set(value As String)
-                Apply(Sub(c) c.FontName = value)
-            End Set
-        End Property
-
-        Public Property Size As Single
-            Get
-                Return First.Size
-            End Get
-            Set(value As Single)
-                Apply(Sub(c) c.Size = value)
-            End Set
-        End Property
-
-        Public ReadOnly Property Bold As MsoTriState
-            Get
-                Return Tri(First.Bold)
-            End Get
-        End Property
-
-        Public ReadOnly Property Italic As MsoTriState
-            Get
-                Return Tri(First.Italic)
-            End Get
-        End Property
-
-        Public ReadOnly Property Underline As MsoTriState
-            Get
-                Return Tri(First.Underline)
-            End Get
-        End Property
-
-        Public ReadOnly Property Superscript As MsoTriState
-            Get
-                Return Tri(First.Superscript)
-            End Get
-        End Property
-
-        Public ReadOnly Property Subscript As MsoTriState
-            Get
-                Return Tri(First.Subscript)
-            End Get
-        End Property
-
-        Public ReadOnly Property Color As ColorFormat
-            Get
-                Return New ColorFormat(First.Color)
-            End Get
-        End Property
-    End Class
-
-    Public Class ColorFormat
-        Public ReadOnly Property RGB As Integer
-
-        Friend Sub New(rgb As Integer)
-            Me.RGB = rgb
-        End Sub
-    End Class
-
-    Public Class TextEffect
-        Inherits WordArt
-
-        Friend Sub New(format As TextChar, text As String)
-            MyBase.New(format, text)
+            MyBase.New(r)
         End Sub
     End Class
 End Namespace

@@ -77,6 +77,96 @@ Namespace OfficeStandIn
     End Class
 
     ''' <summary>
+    ''' A range's font in PowerPoint and Publisher: read from its first character, set on all of
+    ''' them.
+    ''' </summary>
+    Public Class RunFont
+        Friend ReadOnly r As Span
+
+        Friend Sub New(r As Span)
+            Me.r = r
+        End Sub
+
+        Friend ReadOnly Property First As TextChar
+            Get
+                Return If(r.S < r.St.Chars.Count, r.St.Chars(r.S), New TextChar())
+            End Get
+        End Property
+
+        Friend Sub Apply(change As Action(Of TextChar))
+            For i As Integer = r.S To r.E - 1
+                change(r.St.Chars(i))
+            Next
+        End Sub
+
+        Private Shared Function Tri(b As Boolean) As Microsoft.Office.Core.MsoTriState
+            Return If(b, Microsoft.Office.Core.MsoTriState.msoTrue, Microsoft.Office.Core.MsoTriState.msoFalse)
+        End Function
+
+        Public Property Name As String
+            Get
+                Return First.FontName
+            End Get
+            Set(value As String)
+                Apply(Sub(c) c.FontName = value)
+            End Set
+        End Property
+
+        Public Property Size As Single
+            Get
+                Return First.Size
+            End Get
+            Set(value As Single)
+                Apply(Sub(c) c.Size = value)
+            End Set
+        End Property
+
+        Public ReadOnly Property Bold As Microsoft.Office.Core.MsoTriState
+            Get
+                Return Tri(First.Bold)
+            End Get
+        End Property
+
+        Public ReadOnly Property Italic As Microsoft.Office.Core.MsoTriState
+            Get
+                Return Tri(First.Italic)
+            End Get
+        End Property
+
+        Public ReadOnly Property Underline As Microsoft.Office.Core.MsoTriState
+            Get
+                Return Tri(First.Underline)
+            End Get
+        End Property
+
+        Public ReadOnly Property Superscript As Microsoft.Office.Core.MsoTriState
+            Get
+                Return Tri(First.Superscript)
+            End Get
+        End Property
+
+        Public ReadOnly Property Subscript As Microsoft.Office.Core.MsoTriState
+            Get
+                Return Tri(First.Subscript)
+            End Get
+        End Property
+
+        Public ReadOnly Property Color As ColorFormat
+            Get
+                Return New ColorFormat(First.Color)
+            End Get
+        End Property
+    End Class
+
+    Public Class ColorFormat
+        Public ReadOnly Property RGB As Integer
+
+        Friend Sub New(rgb As Integer)
+            Me.RGB = rgb
+        End Sub
+    End Class
+
+    ''' <summary>
     ''' The text of a WordArt shape: one format for the whole text.
     ''' </summary>
     Public Class WordArt

@@ -321,7 +321,7 @@ Module Component
                                 ' before it.
                                 If iCharacter.Text = vbCr Or iCharacter.Text = vbTab Then
                                     parText.Characters(iLoop, 1).Font.Name = "Times New Roman"
-                                    Return iLoop - parIndexFrom - 1
+                                    Return iLoop - parIndexFrom
                                 End If
                             End If
 
@@ -354,7 +354,7 @@ Module Component
                                 Else
                                     If iCharacter.Text = vbCr Or iCharacter.Text = vbTab Then
                                         parText.Characters(iLoop, 1).Font.Name = "Times New Roman"
-                                        Return iLoop - parIndexFrom - 1
+                                        Return iLoop - parIndexFrom
                                     End If
 
                                 End If
@@ -387,7 +387,7 @@ Module Component
                                 Else
                                     If iCharacter.Text = vbCr Or iCharacter.Text = vbTab Then
                                         parText.Characters(iLoop, 1).Font.Name = "Times New Roman"
-                                        Return iLoop - parIndexFrom - 1
+                                        Return iLoop - parIndexFrom
                                     End If
 
                                 End If
@@ -439,7 +439,7 @@ Module Component
             s2 = pfontname.ToUpper
             Select Case s2
                 '************************** IF SYTEM IS Khmer Mool FONTS *******************************
-                Case "KHEK HUYSAVY", "KHEK MOOL", "KHEK WAT SANGSER"
+                Case "KHEK HUYSAVY", "KHEK MOOL", "KHEK WAT SANGKER"
                     Return "Khmer Mool"
                     '************************* IF SYSTEM IS Khmer Kep FONTS ********************************
                 Case "KHEK ANLONGVILL", "KHEK BATTAMBANG", "KHEK RIEL", "KHEK SAMBOT", "KHEK SAMRETH", "KHEK SANGKER", "KHEK SATTAWAT", "KHEK SOVANNAK", "KHEK VANNSEREY"
