@@ -31,6 +31,8 @@ Namespace Microsoft.Office.Interop.Excel
     End Enum
 
     Public Class Application
+        Public ReadOnly Property Name As String = "Microsoft Excel"
+        Public ReadOnly Property CommandBars As New Microsoft.Office.Core.CommandBars()
         Public ReadOnly Property Workbooks As New Workbooks(Me)
         Public ReadOnly Property FindFormat As New CellFormat()
         Public Property Visible As Boolean

@@ -1,8 +1,8 @@
 ' Stand-in for Microsoft Office: GetObject attaches to a running stand-in application. The
 ' environment names what it has open in OFFICE_STANDIN_ and the application's name (WORD,
-' EXCEL, POWERPOINT, PUBLISHER: the path of an open document); without it, it fails as with no
-' application running. Being in the global namespace, it is found before Visual Basic's own
-' GetObject.
+' EXCEL, POWERPOINT, PUBLISHER: the path of an open document; OUTLOOK: its folder of mails);
+' without it, it fails as with no application running. Being in the global namespace, it is
+' found before Visual Basic's own GetObject.
 Public Module OfficeStandInGetObject
     Public Function GetObject(Optional PathName As String = Nothing, Optional [Class] As String = Nothing) As Object
         Dim path As String = Environment.GetEnvironmentVariable("OFFICE_STANDIN_" & UCase(Split([Class] & ".", ".")(0)))
@@ -24,6 +24,8 @@ Public Module OfficeStandInGetObject
                     Dim app As New Microsoft.Office.Interop.Publisher.Application()
                     app.Open(path)
                     Return app
+                Case "outlook.application"
+                    Return New Microsoft.Office.Interop.Outlook.Application()
             End Select
         End If
         Throw New Exception("Cannot create ActiveX component.")

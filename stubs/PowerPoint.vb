@@ -13,6 +13,8 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Enum
 
     Public Class Application
+        Public ReadOnly Property Name As String = "Microsoft PowerPoint"
+        Public ReadOnly Property CommandBars As New Microsoft.Office.Core.CommandBars()
         Public ReadOnly Property Presentations As New Presentations(Me)
         Public Property Visible As MsoTriState
         Friend Active As Presentation

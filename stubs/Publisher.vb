@@ -25,6 +25,8 @@ Namespace Microsoft.Office.Interop.Publisher
     End Enum
 
     Public Class Application
+        Public ReadOnly Property Name As String = "Microsoft Publisher"
+        Public ReadOnly Property CommandBars As New Microsoft.Office.Core.CommandBars()
         Public ReadOnly Property Documents As New Items(Of Document)
         Public Property ScreenUpdating As Boolean = True
 

@@ -39,6 +39,8 @@ Namespace Microsoft.Office.Interop.Word
     Public Class Application
         Implements _Application
 
+        Public ReadOnly Property Name As String = "Microsoft Word"
+        Public ReadOnly Property CommandBars As New Microsoft.Office.Core.CommandBars()
         Public ReadOnly Property Documents As New Documents(Me)
         Public Property Visible As Boolean
         Public Property DisplayAlerts As WdAlertLevel = WdAlertLevel.wdAlertsAll

@@ -162,7 +162,7 @@ Public Class Connect
 
                 Else
                     ' Output mode replaces any temp.htm left by an earlier run.
-                    FileOpen(1, "C:\Temp\temp.htm", OpenMode.Output, OpenAccess.ReadWrite)
+                    FileOpen(1, "C:\Temp\temp.htm", OpenMode.Output, OpenAccess.Write)
                     Print(1, applicationObject.ActiveExplorer.Selection.Item(1).HTMLBody)
                     FileClose(1)
                     ' olDiscard closes the opened message without saving or prompting.
