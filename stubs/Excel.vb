@@ -143,7 +143,7 @@ Namespace Microsoft.Office.Interop.Excel
         Friend Sub Load(file As String)
             FullName = file
             Dim x As New XmlDocument() With {.PreserveWhitespace = True}
-            x.Load(file)
+            x.LoadXml(System.IO.File.ReadAllText(file))
             For Each se As XmlElement In x.DocumentElement.GetElementsByTagName("sheet")
                 Dim ws As New Worksheet(Me) With {.Name = se.GetAttribute("name")}
                 For Each el As XmlElement In se.ChildNodes.OfType(Of XmlElement)()

@@ -72,7 +72,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Friend Sub Load(file As String)
             FullName = file
             Dim x As New XmlDocument() With {.PreserveWhitespace = True}
-            x.Load(file)
+            x.LoadXml(System.IO.File.ReadAllText(file))
             For Each el As XmlElement In x.DocumentElement.ChildNodes.OfType(Of XmlElement)()
                 If el.LocalName = "master" Then
                     SlideMaster.Shapes.List.AddRange(Shape.ReadAll(el))

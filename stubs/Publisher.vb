@@ -73,7 +73,7 @@ Namespace Microsoft.Office.Interop.Publisher
         Friend Sub Load(file As String)
             FullName = file
             Dim x As New XmlDocument() With {.PreserveWhitespace = True}
-            x.Load(file)
+            x.LoadXml(System.IO.File.ReadAllText(file))
             For Each el As XmlElement In x.DocumentElement.ChildNodes.OfType(Of XmlElement)()
                 Dim p As New Page(el)
                 If el.LocalName = "master" Then MasterPages.List.Add(p) Else Pages.List.Add(p)

@@ -59,6 +59,10 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
     End Class
 
+    Public Class ApplicationClass
+        Inherits Application
+    End Class
+
     Public Class Documents
         Inherits Items(Of Document)
         Private ReadOnly app As Application
@@ -143,6 +147,8 @@ Namespace Microsoft.Office.Interop.Word
                           Optional SaveAsAOCELetter As Object = Nothing)
             FullName = System.IO.Path.GetFullPath(CStr(FileName))
             Save()
+            ' Saved as a web page, a document gets a folder for its supporting files beside it.
+            If Equals(FileFormat, WdSaveFormat.wdFormatHTML) Then Directory.CreateDirectory(System.IO.Path.ChangeExtension(FullName, Nothing) & "_files")
         End Sub
 
         Public Sub Close(Optional SaveChanges As Object = Nothing, Optional OriginalFormat As Object = Nothing, Optional RouteDocument As Object = Nothing) Implements _Document.Close
@@ -159,7 +165,7 @@ Namespace Microsoft.Office.Interop.Word
         Friend Sub Load(path As String)
             FullName = System.IO.Path.GetFullPath(path)
             Dim x As New XmlDocument() With {.PreserveWhitespace = True}
-            x.Load(FullName)
+            x.LoadXml(File.ReadAllText(FullName))
             Dim body As XmlNode = If(x.SelectSingleNode("//body"), x.DocumentElement)
             Dim base As New TextChar()
             For Each el As XmlElement In body.SelectNodes("*")
@@ -197,14 +203,14 @@ Namespace Microsoft.Office.Interop.Word
 
         Private Sub ReadParagraph(p As XmlElement, st As Story, base As TextChar)
             Dim f As TextChar = RunMarkup.Styled(p, base)
-            ReadInline(p, st, f, True)
+            ReadInline(p, st, f)
             st.Chars.Add(f.CopyWith(ChrW(13)))
         End Sub
 
-        Private Sub ReadInline(node As XmlNode, st As Story, f As TextChar, block As Boolean)
+        Private Sub ReadInline(node As XmlNode, st As Story, f As TextChar)
             For Each n As XmlNode In node.ChildNodes
                 If TypeOf n Is XmlText OrElse TypeOf n Is XmlWhitespace OrElse TypeOf n Is XmlSignificantWhitespace Then
-                    If n.Value.Trim() = "" AndAlso (block OrElse n.Value.Contains(vbLf)) Then Continue For
+                    If n.Value.Trim() = "" AndAlso n.Value.Contains(vbLf) Then Continue For
                     For Each c As Char In n.Value.Replace(vbCr, "").Replace(vbLf, " ")
                         st.Chars.Add(f.CopyWith(c))
                     Next
@@ -216,7 +222,7 @@ Namespace Microsoft.Office.Interop.Word
                         Dim inner As New Story() With {.OnChange = AddressOf Touch}
                         If cls = "footnote" Then inner.Chars.Add(ef.CopyWith(ChrW(2))) : inner.Chars.Add(ef.CopyWith(" "c))
                         Dim textStart As Integer = inner.Chars.Count
-                        ReadInline(el, inner, ef, False)
+                        ReadInline(el, inner, ef)
                         Dim mark As Anchor = AddMark(st, f, If(cls = "footnote", ChrW(2), ChrW(5)))
                         If cls = "footnote" Then
                             Footnotes.List.Add(New Footnote(New Range(Me, inner, textStart, inner.Chars.Count), New Range(Me, Main, mark)))
@@ -227,12 +233,12 @@ Namespace Microsoft.Office.Interop.Word
                         InlineShapes.List.Add(New InlineShape(New Range(Me, Main, AddMark(st, f, ChrW(1))), New TextEffect(el, f)))
                     ElseIf el.LocalName = "a" Then
                         Dim a As New Anchor With {.Start = st.Chars.Count}
-                        ReadInline(el, st, ef, False)
+                        ReadInline(el, st, ef)
                         a.End = st.Chars.Count
                         st.Anchors.Add(a)
                         Hyperlinks.List.Add(New Hyperlink(New Range(Me, Main, a), el.GetAttribute("href")))
                     Else
-                        ReadInline(el, st, ef, False)
+                        ReadInline(el, st, ef)
                     End If
                 End If
             Next
