@@ -140,7 +140,8 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Friend Sub New(el As XmlElement)
             kind = el.LocalName
             Select Case kind
-                Case "group" : GroupItems.List.AddRange(ReadAll(el))
+                Case "group" ' as in PowerPoint, a group's items are its shapes at every depth
+                    GroupItems.List.AddRange(ReadAll(el).SelectMany(Function(s) If(s.kind = "group", s.GroupItems.List, New List(Of Shape) From {s})))
                 Case "table" : Table = New Table(el)
                 Case "diagram" : Diagram = New Diagram(el)
                 Case "wordart" : TextEffect = New WordArt(RunMarkup.Styled(el, New TextChar()), el.InnerText)
