@@ -1313,7 +1313,7 @@ Module conversion
             System.Windows.Forms.Application.DoEvents()
             rngFind.ClearFormatting()
             rngFind.Font.Name = strfont
-            rngFind.Wrap = Word.WdFindWrap.wdFindStop
+            rngFind.Wrap = Word.WdFindWrap.wdFindContinue
             ' An empty FindText with formatting criteria matches on font alone. When it succeeds,
             ' Word moves wrng onto the matched run, which is why the following lines read
             ' wrng.start and wrng.end as the found text.
@@ -1464,7 +1464,7 @@ Module conversion
             rngSupEvent.format = True
             rngSupEvent.font.Superscript = True
             rngSupEvent.Font.Name = strfont
-            rngSupEvent.Wrap = Word.WdFindWrap.wdFindStop
+            rngSupEvent.Wrap = Word.WdFindWrap.wdFindContinue
             rngSupEvent.Execute(FindText:="", Forward:=True)
             rngSupEvent.format = False
             If rngSupEvent.Found <> True Then
@@ -1521,8 +1521,8 @@ Module conversion
             rngSub.Font.Name = strfont
             rngSub.font.Subscript = True
 
-            ' Unlike SupperScript, this search uses wdFindContinue. The repeated-bounds check and
-            ' the target-font check are what end the loop once a match comes round again.
+            ' Like FindingConvert and SupperScript, this search uses wdFindContinue. The repeated-bounds
+            ' check and the target-font check are what end the loop once a match comes round again.
             rngSub.Wrap = Word.WdFindWrap.wdFindContinue
             rngSub.Execute(FindText:="", Forward:=True)
             rngSub.format = False

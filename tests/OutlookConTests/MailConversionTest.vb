@@ -27,4 +27,28 @@ Public Class MailConversionTest
         Assert.Equal({" កាំ ", "Khmer Kep", "Khmer Mool"}, {link.Text, saved.Range(link.Start, link.Start + 1).Font.Name, saved.Range(link.Start + 1, link.End - 1).Font.Name})
         Assert.Equal({"ខ្ញុំ", "Khmer Mool", "15"}, {saved.Shapes(1).TextEffect.Text, saved.Shapes(1).TextEffect.FontName, CStr(saved.Shapes(1).TextEffect.FontSize)})
     End Sub
+    ''' <summary>
+    ''' Each font's search may start where an earlier font's last match left the range: the Khek run
+    ''' and the superscript stand before runs of fonts searched earlier. A superscript converted as
+    ''' such ends at 12pt; the plain pass would make it 18pt.
+    ''' </summary>
+    <Fact>
+    Public Sub EveryLegacyRunIsConvertedWhateverTheOrderOfItsFonts()
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".htm")
+        IO.File.WriteAllText(file, "<html><body><p><span style=""font-family:'Khek Anlongvill'; font-size:16pt"">kS</span></p>" &
+                                   "<p><sup style=""font-family:'ABC-TEXT-05A'; font-size:30pt"">´</sup><span style=""font-family:'Limon R1'; font-size:16pt"">Exµr</span> " &
+                                   "<span style=""font-family:'Limon S1'; font-size:20pt"">éf¶</span></p></body></html>")
+        Dim doc As Word.Document = New Word.ApplicationClass().Documents.Open(FileName:=file)
+        conversion.convert(doc)
+
+        Dim runs As String = "", key As String = ""
+        For i As Integer = 0 To doc.Range.End - 1
+            Dim c As Word.Range = doc.Range(i, i + 1)
+            If key <> c.Font.Name & " " & c.Font.Size Then key = c.Font.Name & " " & c.Font.Size : runs &= "[" & key & "]"
+            runs &= c.Text
+        Next
+        Assert.Equal("[Khmer Kep 16]កាំ[Times New Roman 12]" & vbCr &
+                     "[Khmer Kep 12]់[Khmer Mool 8]ខ្មែរ[Times New Roman 12] [Khmer Kep 10]ថ្ងៃ[Times New Roman 12]" & vbCr, runs)
+    End Sub
 End Class
