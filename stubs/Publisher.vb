@@ -154,7 +154,8 @@ Namespace Microsoft.Office.Interop.Publisher
         Friend Sub New(el As XmlElement)
             kind = el.LocalName
             Select Case kind
-                Case "group" : GroupItems.List.AddRange(el.ChildNodes.OfType(Of XmlElement)().Select(Function(e) New Shape(e)))
+                Case "group" ' as in PowerPoint, a group's items are its shapes at every depth
+                    GroupItems.List.AddRange(el.ChildNodes.OfType(Of XmlElement)().Select(Function(e) New Shape(e)).SelectMany(Function(s) If(s.kind = "group", s.GroupItems.List, New List(Of Shape) From {s})))
                 Case "table" : Table = New Table(el)
                 Case "wordart" : TextEffect = New WordArt(RunMarkup.Styled(el, New TextChar()), el.InnerText)
                 Case Else : frame = New TextFrame(el)

@@ -10,7 +10,8 @@ Public Class PublisherConversionTest
         "<publication><master><header><span style=""font-family:'Limon S1'; font-size:20pt"">´</span></header>" &
         "<footer><span style=""font-family:'Limon R1'; font-size:20pt"">´</span></footer></master>" &
         "<page><shape><span style=""font-family:'Limon S1'; font-size:36pt"">éf¶ExqñaMkMeNIt</span><span style=""font-family:Arial; font-size:18pt""> text</span></shape>" &
-        "<group><shape><span style=""font-family:'Khek Wat Sangker'; font-size:20pt"">kS</span></shape></group>" &
+        "<group><shape><span style=""font-family:'Khek Wat Sangker'; font-size:20pt"">kS</span></shape>" &
+        "<group><shape><span style=""font-family:'ABC-TEXT-05A'; font-size:20pt"">ka</span></shape></group></group>" &
         "<table><row><cell><span style=""font-family:'ABC-TEXT-05'; font-size:30pt"">á</span></cell><cell>plain</cell></row></table>" &
         "<wordart style=""font-family:'Khek Anlongvill'; font-size:40pt"">kS</wordart></page></publication>"
 
@@ -35,6 +36,7 @@ Public Class PublisherConversionTest
         AssertRun(shapes.Shapes(1).TextFrame.TextRange.Characters(1, 16), "ថ្ងៃខែឆ្នាំកំណើត", "Khmer Kep", 18)
         AssertRun(shapes.Shapes(1).TextFrame.TextRange.Characters(17, 5), " text", "Arial", 18)
         AssertRun(shapes.Shapes(2).GroupItems(1).TextFrame.TextRange.Characters(1, 3), "កាំ", "Khmer Mool", 20)
+        AssertRun(shapes.Shapes(2).GroupItems(2).TextFrame.TextRange.Characters(1, 2), "កា", "Khmer Kep", 12)
         AssertRun(shapes.Shapes(3).Table.Cells(1).TextRange.Characters(1, 2), "បា", "Khmer Kep", 18)
         Assert.Equal("plain" & vbCr, shapes.Shapes(3).Table.Cells(2).TextRange.Text)
         Assert.Equal({"កាំ", "Khmer Kep"}, {shapes.Shapes(4).TextEffect.Text, shapes.Shapes(4).TextEffect.FontName})
