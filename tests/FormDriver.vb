@@ -32,13 +32,16 @@ Friend Module FormDriver
     ''' <summary>
     ''' Writes the source into a new folder, lets the stand-in application that the variable names
     ''' hold it open, converts it with the form's Convert button and checks that the source is
-    ''' unchanged; returns the path of the converted copy, "name(Unicode).ext".
+    ''' unchanged; returns the path of the converted copy, "name(Unicode).ext", which holds oldCopy
+    ''' before the run when that is given.
     ''' </summary>
-    Friend Function ConvertOpenFile(variable As String, name As String, source As String, newForm As Func(Of Form)) As String
+    Friend Function ConvertOpenFile(variable As String, name As String, source As String, newForm As Func(Of Form), Optional oldCopy As String = Nothing) As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(dir)
         Dim src As String = Path.Combine(dir, name)
         File.WriteAllText(src, source)
+        Dim copy As String = Path.Combine(dir, Path.GetFileNameWithoutExtension(name) & "(Unicode)" & Path.GetExtension(name))
+        If oldCopy IsNot Nothing Then File.WriteAllText(copy, oldCopy)
         Environment.SetEnvironmentVariable(variable, src)
         Try
             Dim form As Form = newForm()
@@ -47,6 +50,6 @@ Friend Module FormDriver
             Environment.SetEnvironmentVariable(variable, Nothing)
         End Try
         Assert.Equal(source, File.ReadAllText(src))
-        Return Path.Combine(dir, Path.GetFileNameWithoutExtension(name) & "(Unicode)" & Path.GetExtension(name))
+        Return copy
     End Function
 End Module

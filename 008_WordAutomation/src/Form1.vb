@@ -147,7 +147,7 @@ Partial Public Class Form1
                     txtSaveAs.Text = ""
                     Exit Sub
                 Else
-                    xlBook.Save()
+                    xlBook.SaveAs(txtSaveAs.Text)
                 End If
             Else
                 xlBook.SaveAs(txtSaveAs.Text)

@@ -55,6 +55,15 @@ Public Class ExcelConversionTest
         AssertRun(chart.Axes(Excel.XlAxisType.xlValue).AxisTitle, "ខ្ញុំ", "Khmer Kep", 10)
     End Sub
 
+    <Fact>
+    Public Sub OverwritingAnExistingCopyWritesTheSourcesConversionIntoIt()
+        Dim copy As String = ConvertOpenFile("OFFICE_STANDIN_EXCEL", "book.xls", "<workbook><sheet name=""Sheet1""><cell ref=""A1"" style=""" & Limon & """>´</cell></sheet></workbook>",
+                                             Function() New WordAutomation.Form1(), "<workbook><sheet name=""Old""><cell ref=""A1"">old</cell></sheet></workbook>")
+        Dim ws As Excel.Worksheet = New Excel.ApplicationClass().Workbooks.Open(copy).Worksheets(1)
+        Assert.Equal("Sheet1", ws.Name)
+        AssertRun(ws.Range("A1"), "ខ្ញុំ", "Khmer Kep", 10)
+    End Sub
+
     <Theory>
     <InlineData("Limon S1", "Khmer Kep")>
     <InlineData("Limon R2", "Khmer Mool")>
