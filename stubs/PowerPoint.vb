@@ -56,6 +56,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         End Sub
 
         Public Sub Save()
+            If Not app.Presentations.List.Contains(Me) Then Throw New InvalidOperationException("The presentation is closed.")
             Write(FullName)
         End Sub
 

@@ -6,15 +6,25 @@ Imports System.Windows.Forms
 ''' </summary>
 Friend Module FormDriver
     ''' <summary>
+    ''' The texts of the message boxes that the last RunForm answered.
+    ''' </summary>
+    Friend ReadOnly Messages As New List(Of String)
+
+    ''' <summary>
     ''' Shows the form, runs the action and answers every message box that it raises by closing
     ''' it.
     ''' </summary>
     Friend Sub RunForm(form As Form, action As Action)
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Messages.Clear()
         Dim answer As New Timer() With {.Interval = 200}
         AddHandler answer.Tick, Sub()
                                     For Each f As Form In Application.OpenForms
-                                        If f IsNot form AndAlso f.Modal Then f.Close() : Exit For
+                                        If f IsNot form AndAlso f.Modal Then
+                                            Messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
+                                            f.Close()
+                                            Exit For
+                                        End If
                                     Next
                                 End Sub
         answer.Start()

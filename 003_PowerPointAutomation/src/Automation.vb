@@ -167,8 +167,8 @@ Public Class Automation
                                 End If
 
                                 ' A presentation already open at the target path is closed first
-                                ' so that SaveAs can write over it.
-                                If ExistsPresentation(txtSaveAs.Text.ToString) Then
+                                ' so that SaveAs can write over it, unless it is the source itself.
+                                If ExistsPresentation(txtSaveAs.Text.ToString) And txtSaveAs.Text <> txtBrowse.Text Then
                                     myApp.Presentations.Item(GetIndexOf(txtSaveAs.Text.ToString)).Close()
                                 End If
 
@@ -184,8 +184,8 @@ Public Class Automation
                                 ' the button again works on the copy.
                                 txtBrowse.Text = txtSaveAs.Text
 
-                            Catch
-
+                            Catch myException
+                                MsgBox(myException.Message, MsgBoxStyle.Critical, "Power Point Khmer Standardization")
                             End Try
                         Else
                             Try
@@ -204,7 +204,7 @@ Public Class Automation
                                     End If
                                 End If
 
-                                If ExistsPresentation(txtSaveAs.Text.ToString) Then
+                                If ExistsPresentation(txtSaveAs.Text.ToString) And txtSaveAs.Text <> txtBrowse.Text Then
                                     myApp.Presentations.Item(GetIndexOf(txtSaveAs.Text.ToString)).Close()
                                 End If
 
@@ -215,8 +215,8 @@ Public Class Automation
                                 myPresent.Save()
                                 txtBrowse.Text = txtSaveAs.Text
 
-                            Catch
-
+                            Catch myException
+                                MsgBox(myException.Message, MsgBoxStyle.Critical, "Power Point Khmer Standardization")
                             End Try
 
                         End If
@@ -225,7 +225,7 @@ Public Class Automation
                     End If
                 End If
 
-                ' This is reached after success, after a swallowed error, and when no save path
+                ' This is reached after success, after a reported error, and when no save path
                 ' was chosen; in every case the form goes back to its idle state.
                 btnConvert.Text = "Convert to Unicode"
                 PBar.Value = 0

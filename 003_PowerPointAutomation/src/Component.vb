@@ -137,6 +137,7 @@ Module Component
             pForm.txtSaveAs.Text = ""
             pForm.btnConvert.Text = "Convert to Unicode"
         Catch ee As Exception
+            MsgBox(ee.Message, MsgBoxStyle.Critical, "Power Point Khmer Standardization")
             pForm.txtBrowse.Text = ""
             pForm.txtSaveAs.Text = ""
             pForm.btnConvert.Text = "Convert to Unicode"
@@ -156,7 +157,7 @@ Module Component
             Exit Function
         End If
         ' Check if first character is newline or tab
-        If pTextRange.Characters(pIndexFrom, 1).Text = vbCrLf Or pTextRange.Characters(pIndexFrom, 1).Text = vbTab Then
+        If pTextRange.Characters(pIndexFrom, 1).Text = vbCr Or pTextRange.Characters(pIndexFrom, 1).Text = vbTab Then
             ' A break or tab at the start still counts as one character, so the caller always
             ' moves forward.
             Return 1
@@ -190,7 +191,7 @@ Module Component
                     vIndexTo = pIndexFrom + 1
                     While vIndexTo <= pTextRange.Length
                         vTextRange = pTextRange.Characters(vIndexTo, 1)
-                        If vTextRange.Text = vbCrLf Or vTextRange.Text = vbTab Then
+                        If vTextRange.Text = vbCr Or vTextRange.Text = vbTab Then
                             Return vIndexTo - pIndexFrom
                         ElseIf generateFontName(vTextRange.Font.Name) <> vGenerateFont Then
                             Return vIndexTo - pIndexFrom
@@ -215,7 +216,7 @@ Module Component
                     vIndexTo = pIndexFrom + 1
                     While vIndexTo <= pTextRange.Length
                         vTextRange = pTextRange.Characters(vIndexTo, 1)
-                        If vTextRange.Text = vbCrLf Or vTextRange.Text = vbTab Then
+                        If vTextRange.Text = vbCr Or vTextRange.Text = vbTab Then
                             Return vIndexTo - pIndexFrom
                         ElseIf generateFontName(vTextRange.Font.Name) <> vGenerateFont Then
                             Return vIndexTo - pIndexFrom
@@ -240,7 +241,7 @@ Module Component
                     vIndexTo = pIndexFrom + 1
                     While vIndexTo <= pTextRange.Length
                         vTextRange = pTextRange.Characters(vIndexTo, 1)
-                        If vTextRange.Text = vbCrLf Or vTextRange.Text = vbTab Then
+                        If vTextRange.Text = vbCr Or vTextRange.Text = vbTab Then
                             Return vIndexTo - pIndexFrom
                         ElseIf generateFontName(vTextRange.Font.Name) <> vGenerateFont Then
                             Return vIndexTo - pIndexFrom
@@ -333,7 +334,7 @@ Module Component
         End If
         For vIndex = 1 To pGroupItem.Count
             If pGroupItem(vIndex).Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
-                ConvertRecus(pGroupItem)
+                ConvertRecus(pGroupItem(vIndex).GroupItems)
             Else
                 ConvertInShape(pGroupItem(vIndex))
             End If

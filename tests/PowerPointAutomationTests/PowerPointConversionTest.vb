@@ -44,6 +44,55 @@ Public Class PowerPointConversionTest
         AssertRun(p.Slides(2).Shapes(3).Diagram.Nodes(1).TextShape.TextFrame.TextRange, "ខ្ញុំ", "Khmer Kep", 10)
     End Sub
 
+    ''' <summary>
+    ''' After a stopped run the converted copy is both source and target: converting again goes on
+    ''' in that copy, open or not, instead of closing it before its SaveAs.
+    ''' </summary>
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub ConvertingAgainWithTheSourceAsTargetConvertsItInPlace(open As Boolean)
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".ppt")
+        IO.File.WriteAllText(file, "<presentation><slide><shape><span style=""font-family:'Limon S1'; font-size:20pt"">´</span></shape></slide></presentation>")
+        RunOn(file, open, file)
+        Assert.Equal("Conversion completed.", Messages.Last())
+        AssertRun(New PowerPoint.Application().Presentations.Open(file).Slides(1).Shapes(1).TextFrame.TextRange, "ខ្ញុំ", "Khmer Kep", 10)
+    End Sub
+
+    ''' <summary>
+    ''' A presentation that can't be opened, or a copy that can't be saved, is reported.
+    ''' </summary>
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub AFailedOpenOrSaveIsReported(open As Boolean)
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".ppt")
+        IO.File.WriteAllText(file, If(open, Source, "not a presentation"))
+        RunOn(file, open, IO.Path.Combine(file & ".missing", "deck(Unicode).ppt"))
+        Assert.Single(Messages)
+        Assert.NotEqual("Conversion completed.", Messages(0))
+    End Sub
+
+    ''' <summary>
+    ''' Converts file into target with the form, as a presentation that PowerPoint has open or as
+    ''' one that the user browsed to.
+    ''' </summary>
+    Private Shared Sub RunOn(file As String, open As Boolean, target As String)
+        If open Then Environment.SetEnvironmentVariable("OFFICE_STANDIN_POWERPOINT", file)
+        Try
+            Dim form As New Automation()
+            RunForm(form, Sub()
+                              form.txtBrowse.Text = file
+                              form.txtSaveAs.Text = target
+                              hasActiveApplication = True
+                              hasActivePresentation = True
+                              Click(form, "btnConvert")
+                          End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("OFFICE_STANDIN_POWERPOINT", Nothing)
+        End Try
+    End Sub
+
     <Theory>
     <InlineData("Limon S1", "Khmer Kep")>
     <InlineData("Limon R1", "Khmer Mool")>
