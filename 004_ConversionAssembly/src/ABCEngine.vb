@@ -212,15 +212,15 @@ Public Class ABCEngine
                 i += 1
                 Return New UnicodeWithType(ConsonantSet.NYO, KhmerScriptSet.CONSONANT_MUUSIKATOAN)
             ElseIf nextKhmerCode.code = VariousSignSet.NIKAHIT Then
-                ' Looks past the NIKAHIT. Stepping back one from where the lookahead stopped keeps
-                ' the NIKAHIT for output: with the AA at k, no match leaves i at k, and a
-                ' following vowel leaves i at k+1.
+                ' Looks past the NIKAHIT, then keeps the NIKAHIT for output: with the AA at k, no
+                ' match leaves i at k, and any match, a J that the lookahead took included, leaves
+                ' i at k+1.
                 Dim nextIndex As Long = i + 1
                 Dim uni As UnicodeWithType = catchSpecialCaseNYO(khmerUni, str, nextIndex)
-                If i <= nextIndex Then
+                If i + 1 = nextIndex Then
                     i = nextIndex - 1
                 Else
-                    i = nextIndex
+                    i += 1
                 End If
                 Return uni
             End If

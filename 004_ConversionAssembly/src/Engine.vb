@@ -27,7 +27,7 @@ Public Class Engine
 			ligne = ""
 			Do
 				ligne = thisStream.readLine()
-				If ligne <> "" AndAlso ligne.Substring(0,1)<> "#"  Then
+				If Trim(ligne) <> "" AndAlso Trim(ligne).Substring(0,1)<> "#"  Then
 					ligne = Trim (ligne)
 					indexStr = CType ("&H" & ligne.Substring(0, 4), Integer)
 					unicodeBlocCharterInt = CType ("&H" & ligne.Substring(5, 4), Integer)

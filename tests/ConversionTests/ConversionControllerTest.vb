@@ -80,6 +80,8 @@ Public Class ConversionControllerTest
     <InlineData("BaMg", "ពាំង", "Limon S1")>
     <InlineData("k ³", "ក ៖", "Limon S1")>
     <InlineData("sJïa", "សញ្ញា", "Khek Anlongvill")>
+    <InlineData("Óß", "ឨ", "Khek Anlongvill")>
+    <InlineData("BaMg", "ពាំង", "Khek Anlongvill")>
     Public Sub LookaheadMergesOnlyWhatItMatches(legacy As String, unicode As String, font As String)
         Assert.Equal(unicode, Convert(legacy, font))
     End Sub

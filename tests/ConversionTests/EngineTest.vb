@@ -5,8 +5,9 @@ Public Class EngineTest
     <Fact>
     Public Sub GetUnicodePassesControlCodesMapsKnownCodesAndStarsTheRest()
         Dim path As String = System.IO.Path.GetTempFileName()
-        File.WriteAllText(path, "# test map" & vbLf & "006B 1780 1" & vbLf)
-        Dim eng As New Engine(path)
+        File.WriteAllText(path, "# test map" & vbLf & "   " & vbLf & "006B 1780 1" & vbLf)
+        Dim eng As Engine = Nothing
+        RunForm(New Windows.Forms.Form(), Sub() eng = New Engine(path))
         File.Delete(path)
 
         Dim tab As UnicodeWithType = eng.getUnicode(ControlChars.Tab)
