@@ -58,6 +58,7 @@ Namespace Microsoft.Office.Interop.Publisher
         End Sub
 
         Public Sub Save()
+            If Not app.Documents.List.Contains(Me) Then Throw New InvalidOperationException("The publication is closed.")
             Write(FullName)
         End Sub
 
@@ -125,20 +126,8 @@ Namespace Microsoft.Office.Interop.Publisher
         End Sub
     End Class
 
-    ''' <summary>
-    ''' A group whose members can be put back by index, as the converter does.
-    ''' </summary>
     Public Class GroupShapes
         Inherits Items(Of Shape)
-
-        Default Public Shadows Property Item(index As Integer) As Shape
-            Get
-                Return List(index - 1)
-            End Get
-            Set(value As Shape)
-                List(index - 1) = value
-            End Set
-        End Property
     End Class
 
     ''' <summary>

@@ -187,8 +187,8 @@ Public Class Automation
                                             Me.btnSaveAs.Select()
                                             Exit Sub
                                         Else
-                                            ' Close the target file if it is open
-                                            If ExistsDocument(Me.txtSaveAs.Text.ToString) = True Then
+                                            ' Close the target file if it is open, unless it is the source
+                                            If ExistsDocument(Me.txtSaveAs.Text.ToString) = True And Me.txtSaveAs.Text <> Me.txtBrowse.Text Then
                                                 ' An open target document is closed before SaveAs
                                                 ' overwrites its file.
                                                 myPublisher.Documents(GetIndexOf(Me.txtSaveAs.Text.ToString)).Close()
@@ -208,6 +208,7 @@ Public Class Automation
                                     ' starts from that copy.
                                     Me.txtBrowse.Text = Me.txtSaveAs.Text
                                 Catch ex As Exception
+                                    MsgBox(ex.Message, MsgBoxStyle.Critical, "Pubisher Khmer standardization")
                                 End Try
 
                             Else
@@ -223,6 +224,7 @@ Public Class Automation
                                                 "] already exists," & vbNewLine & _
                                         "Do you want to over wirte this file?", _
                                         MsgBoxStyle.YesNo, "Pubisher Khmer standardization") = MsgBoxResult.No Then
+                                            myDocument.Close()
                                             Me.btnConvert.Text = "Convert to Unicode"
                                             Me.btnBrowse.Enabled = True
                                             Me.btnSaveAs.Enabled = True
@@ -230,8 +232,8 @@ Public Class Automation
                                             Me.btnSaveAs.Select()
                                             Exit Sub
                                         Else
-                                            ' Close the target file if it is open
-                                            If ExistsDocument(Me.txtSaveAs.Text.ToString) = True Then
+                                            ' Close the target file if it is open, unless it is the source
+                                            If ExistsDocument(Me.txtSaveAs.Text.ToString) = True And Me.txtSaveAs.Text <> Me.txtBrowse.Text Then
                                                 myPublisher.Documents(GetIndexOf(Me.txtSaveAs.Text.ToString)).Close()
                                             End If
                                         End If
@@ -246,12 +248,13 @@ Public Class Automation
                                     ' after conversion.
                                     myDocument.Close()
                                 Catch ex As Exception
+                                    MsgBox(ex.Message, MsgBoxStyle.Critical, "Pubisher Khmer standardization")
                                 End Try
                             End If
                         End If
                     End If
                 End If
-                ' The controls are reset here after every outcome, including exceptions swallowed
+                ' The controls are reset here after every outcome, including exceptions reported
                 ' in the branches above.
                 Me.btnConvert.Text = "Convert to Unicode"
                 Me.PBar.Value = 0

@@ -145,8 +145,9 @@ Module Component
             myPublisher.ScreenUpdating = True
 
         Catch ex As Exception
-            ' On failure the paths are cleared and the button is reset, so the user must choose
-            ' the file again.
+            ' On failure the error is shown, the paths are cleared and the button is reset, so the
+            ' user must choose the file again.
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Pubisher Khmer standardization")
             pForm.txtBrowse.Text = ""
             pForm.txtSaveAs.Text = ""
             pForm.btnConvert.Text = "Convert to Unicode"
@@ -155,7 +156,7 @@ Module Component
     End Sub
 
     ''' <summary>
-    ''' parGroup is late-bound, so both GroupItems and nested groups can be walked; groups at any
+    ''' parGroup is late-bound; a nested group is walked through its GroupItems, so groups at any
     ''' depth are recursed.
     ''' </summary>
     Public Sub ConvertRecus(ByRef parGroup As Object)
@@ -166,14 +167,12 @@ Module Component
 
         For zIndex = 1 To parGroup.Count
             If parGroup.Item(zIndex).Type = Publisher.PbShapeType.pbGroup Then
-                iSlideTemp = parGroup.Item(zIndex)
+                iSlideTemp = parGroup.Item(zIndex).GroupItems
                 ConvertRecus(iSlideTemp)
-                parGroup.Item(zIndex) = iSlideTemp
             Else
                 iShapeTemp = parGroup.Item(zIndex)
                 iShape = iShapeTemp
                 ConvertInShape(iShape)
-                parGroup.Item(zIndex) = iShape
             End If
         Next
     End Sub
@@ -240,9 +239,8 @@ Module Component
                             strFSNonUnicode.sentence = iTextRange.Text
                             strFSNonUnicode.fontName = iTextRange.Font.Name
                             strFSUnicode = ConvertToUnicode.toUnicode(strFSNonUnicode)
-                            ' The scale follows the font of the cell's first character, not of
-                            ' this run.
-                            iTextRange.Font.Size = generateFontSize(iCell.TextRange)
+                            ' The scale follows the font of this run's first character.
+                            iTextRange.Font.Size = generateFontSize(iTextRange)
                             iTextRange.Font.SizeBi = iTextRange.Font.Size
                             strFontName = generateFontName(iTextRange.Font.Name)
                             iTextRange.Font.Name = strFontName

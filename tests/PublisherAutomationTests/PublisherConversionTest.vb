@@ -12,7 +12,7 @@ Public Class PublisherConversionTest
         "<page><shape><span style=""font-family:'Limon S1'; font-size:36pt"">éf¶ExqñaMkMeNIt</span><span style=""font-family:Arial; font-size:18pt""> text</span></shape>" &
         "<group><shape><span style=""font-family:'Khek Wat Sangker'; font-size:20pt"">kS</span></shape>" &
         "<group><shape><span style=""font-family:'ABC-TEXT-05A'; font-size:20pt"">ka</span></shape></group></group>" &
-        "<table><row><cell><span style=""font-family:'ABC-TEXT-05'; font-size:30pt"">á</span></cell><cell>plain</cell></row></table>" &
+        "<table><row><cell><span style=""font-family:Arial; font-size:12pt"">x</span><span style=""font-family:'ABC-TEXT-05'; font-size:30pt"">á</span></cell><cell>plain</cell></row></table>" &
         "<wordart style=""font-family:'Khek Anlongvill'; font-size:40pt"">kS</wordart></page></publication>"
 
     Private Shared Sub AssertRun(r As Publisher.TextRange, text As String, font As String, size As Single)
@@ -37,9 +37,58 @@ Public Class PublisherConversionTest
         AssertRun(shapes.Shapes(1).TextFrame.TextRange.Characters(17, 5), " text", "Arial", 18)
         AssertRun(shapes.Shapes(2).GroupItems(1).TextFrame.TextRange.Characters(1, 3), "កាំ", "Khmer Mool", 20)
         AssertRun(shapes.Shapes(2).GroupItems(2).TextFrame.TextRange.Characters(1, 2), "កា", "Khmer Kep", 12)
-        AssertRun(shapes.Shapes(3).Table.Cells(1).TextRange.Characters(1, 2), "បា", "Khmer Kep", 18)
+        AssertRun(shapes.Shapes(3).Table.Cells(1).TextRange.Characters(2, 2), "បា", "Khmer Kep", 18)
         Assert.Equal("plain" & vbCr, shapes.Shapes(3).Table.Cells(2).TextRange.Text)
         Assert.Equal({"កាំ", "Khmer Kep"}, {shapes.Shapes(4).TextEffect.Text, shapes.Shapes(4).TextEffect.FontName})
+    End Sub
+
+    ''' <summary>
+    ''' After a run the converted copy is both source and target: converting again goes on in
+    ''' that copy, open or not, instead of closing it before its SaveAs.
+    ''' </summary>
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub ConvertingAgainWithTheSourceAsTargetConvertsItInPlace(open As Boolean)
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".pub")
+        IO.File.WriteAllText(file, "<publication><page><shape><span style=""font-family:'Limon S1'; font-size:20pt"">´</span></shape></page></publication>")
+        RunOn(file, open, file)
+        Assert.Equal("Conversion completed.", Messages.Last())
+        AssertRun(New Publisher.Application().Open(file).Pages(1).Shapes(1).TextFrame.TextRange.Characters(1, 5), "ខ្ញុំ", "Khmer Kep", 10)
+    End Sub
+
+    ''' <summary>
+    ''' A publication that can't be opened, or a copy that can't be saved, is reported.
+    ''' </summary>
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub AFailedOpenOrSaveIsReported(open As Boolean)
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".pub")
+        IO.File.WriteAllText(file, If(open, Source, "not a publication"))
+        RunOn(file, open, IO.Path.Combine(file & ".missing", "book(Unicode).pub"))
+        Assert.Single(Messages)
+        Assert.NotEqual("Conversion completed.", Messages(0))
+    End Sub
+
+    ''' <summary>
+    ''' Converts file into target with the form, as a publication that Publisher has open or as one
+    ''' that the user browsed to.
+    ''' </summary>
+    Private Shared Sub RunOn(file As String, open As Boolean, target As String)
+        If open Then Environment.SetEnvironmentVariable("OFFICE_STANDIN_PUBLISHER", file)
+        Try
+            Dim form As New Automation()
+            RunForm(form, Sub()
+                              form.txtBrowse.Text = file
+                              form.txtSaveAs.Text = target
+                              hasActiveApplication = True
+                              hasActiveDocument = True
+                              Click(form, "btnConvert")
+                          End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("OFFICE_STANDIN_PUBLISHER", Nothing)
+        End Try
     End Sub
 
     <Theory>
