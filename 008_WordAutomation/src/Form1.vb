@@ -85,7 +85,7 @@ Partial Public Class Form1
         ' Check all conditions before converting
         ' Make sure there are work book to conver and the save as path is choosen
 
-        On Error Resume Next
+        On Error GoTo ConvertFailed
         If txtBrowse.Text = "" Then
             MsgBox("There is no work book to convert," & ControlChars.NewLine & _
             "Please browse the work book to convert.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Excel Khmer Standardization")
@@ -177,12 +177,16 @@ Partial Public Class Form1
             ' Resets the bar, whose Maximum is 1000, for the next conversion.
             PBar.Value = 0
         End If
+        Exit Sub
+ConvertFailed:
+        ' A workbook that can't be opened, saved or converted is reported, not shown as done.
+        MsgBox(Err.Description, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Excel Khmer Standardization")
     End Sub
 
     Private Sub Form1_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         Try
             component.skip = True
-            If xlBook Is Nothing = False And xlBook.Name = xlBook.FullName Then xlBook.Save()
+            If xlBook Is Nothing = False AndAlso xlBook.Name = xlBook.FullName Then xlBook.Save()
             If xlApp Is Nothing = False Then xlApp.Visible = True
             xlSheet = Nothing
             xlBook = Nothing

@@ -58,7 +58,7 @@ Module component
     End Sub
 
     ''' <summary>
-    ''' Compares each character from parIndexFrom + 1 up to index parRange.Count against the one at
+    ''' Compares each character from parIndexFrom + 1 to the cell's last against the one at
     ''' parIndexFrom on mapped font name, colour, bold, italic, underline, superscript and
     ''' subscript. Legacy fonts that map to the same Unicode font count as one.
     ''' </summary>
@@ -68,7 +68,7 @@ Module component
         On Error Resume Next
 
         i = parIndexFrom
-        j = parRange.Count
+        j = parRange.Characters.Count
         With parRange.Characters(i, 1)
             ft = GenerateFontName(.Font.Name)
             clr = .Font.Color
@@ -201,16 +201,15 @@ Module component
                 Select Case Microsoft.VisualBasic.Left(Fi.Font.Name, 4)
                     Case "Limo"
                         Try
-                            ft = GenerateFontName(Fi.Font.Name)
+                            ft = Fi.Font.Name
                             i = i + 1
                             While i <= parText.Characters.Count
                                 System.Windows.Forms.Application.DoEvents()
                                 If skip Then Exit Function
                                 Fi = parText.Characters(i, 1)
-                                ' Target names are compared, not source names, so "Limon F1" and
-                                ' "Limon R2" (both "Khmer Mool") stay in one run while a "Limon S"
-                                ' character ends it.
-                                If ft <> GenerateFontName(Fi.Font.Name) Then Return i - parIndexFrom
+                                ' Source names are compared, so a run keeps one legacy font and its
+                                ' font name can be read: "Limon F1" and "Limon R2" make two runs.
+                                If ft <> Fi.Font.Name Then Return i - parIndexFrom
                                 If (j <> Fi.Font.Color) Or _
                                    (ID(0) <> Fi.Font.Bold) Or _
                                    (ID(1) <> Fi.Font.Italic) Or _
@@ -226,13 +225,13 @@ Module component
                         End Try
                     Case "ABC-"
                         Try
-                            ft = GenerateFontName(Fi.Font.Name)
+                            ft = Fi.Font.Name
                             i = i + 1
                             While i <= parText.Characters.Count
                                 System.Windows.Forms.Application.DoEvents()
                                 If skip Then Exit Function
                                 Fi = parText.Characters(i, 1)
-                                If ft <> GenerateFontName(Fi.Font.Name) Then Return i - parIndexFrom
+                                If ft <> Fi.Font.Name Then Return i - parIndexFrom
                                 If (j <> Fi.Font.Color) Or _
                                     (ID(0) <> Fi.Font.Bold) Or _
                                     (ID(1) <> Fi.Font.Italic) Or _
@@ -246,13 +245,13 @@ Module component
                         End Try
                     Case "Khek"
                         Try
-                            ft = GenerateFontName(Fi.Font.Name)
+                            ft = Fi.Font.Name
                             i = i + 1
                             While i <= parText.Characters.Count
                                 System.Windows.Forms.Application.DoEvents()
                                 If skip Then Exit Function
                                 Fi = parText.Characters(i, 1)
-                                If ft <> GenerateFontName(Fi.Font.Name) Then Return i - parIndexFrom
+                                If ft <> Fi.Font.Name Then Return i - parIndexFrom
                                 If (j <> Fi.Font.Color) Or _
                                     (ID(0) <> Fi.Font.Bold) Or _
                                     (ID(1) <> Fi.Font.Italic) Or _

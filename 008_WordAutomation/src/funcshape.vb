@@ -106,8 +106,8 @@ Module funcshape
                 Next
 
                 ' Increment takes an Integer, so 30 / sum is rounded. A sheet with 4 shapes adds 8
-                ' (7.5 rounded to even), and one with 7 shapes adds 4.
-                frmMe.PBar.Increment((30 / sum))
+                ' (7.5 rounded to even), and one with 7 shapes adds 4; one with none adds nothing.
+                If sum > 0 Then frmMe.PBar.Increment((30 / sum))
             Next
         Catch ex As Exception
 
@@ -146,6 +146,7 @@ Module funcshape
         ' Starts from 30, the share given to the shape pass, and fills the remaining 70 across the
         ' sheets.
         frmMe.PBar.Value = 30
+        myval = 0
         ' For Each reuses the module field xlSheet and replaces the sheet stored by start.
         For Each xlSheet In xlapp.ActiveWorkbook.Worksheets
             Try
@@ -195,9 +196,9 @@ Module funcshape
 
                                     format(.Shape.TextFrame.Characters(start, text.Length), bol, ita, und)
 
-                                    ' Moves the loop index past the run just rewritten so its
-                                    ' converted characters are not examined again.
-                                    start = start + text.Length
+                                    ' Moves the loop index onto the last character of the run just
+                                    ' rewritten, so Next goes on with the character after it.
+                                    start = start + text.Length - 1
                                 End If
                             Next
                         End If
@@ -219,8 +220,9 @@ Module funcshape
                 Next
 
                 ' countcr is this sheet's comments plus charts, so a sheet with one comment and
-                ' one chart adds 70 / 2 = 35. myval is module-level, so it adds up across sheets.
-                myval = myval + (70 / countcr)
+                ' one chart adds 70 / 2 = 35, and one with neither adds nothing. myval is
+                ' module-level and starts from 0 on each run, so it adds up across sheets.
+                If countcr > 0 Then myval = myval + (70 / countcr)
                 ' myval \ 1 turns myval into a whole number before it is added to 30. Math.Min
                 ' keeps the bar at or below 100.
                 frmMe.PBar.Value = CInt(Math.Min(30 + myval \ 1, 100))
@@ -484,7 +486,7 @@ Module funcshape
 
                                 formatColor(.TextFrame.Characters(start, content.Length), col)
 
-                                start = start + content.Length
+                                start = start + content.Length - 1
                             End If
                         Next
                     End If

@@ -17,11 +17,16 @@ Public Class ExcelConversionTest
         "<cell ref=""B1"" style=""font-family:'ABC-TEXT-05'; font-size:12pt"">á</cell>" &
         "<cell ref=""B2"" style=""font-family:'Khek Anlongvill'; font-size:14pt"">kS</cell>" &
         "<cell ref=""C1"" style=""font-family:'Limon S1'; font-size:14pt"">2026</cell>" &
+        "<cell ref=""A3""><b style=""" & Limon & """>´</b><span style=""" & Limon & """>´</span></cell>" &
+        "<cell ref=""A4""><span style=""" & Limon & """>´</span><span style=""font-family:'Limon S2'; font-size:20pt"">´</span></cell>" &
         "<comment ref=""A1""><span style=""" & Limon & """>´</span></comment>" &
+        "<comment ref=""A2""><span style=""" & Limon & """>k</span><span style=""font-family:'Limon R1'; font-size:20pt"">k</span></comment>" &
         "<shape type=""textbox""><span style=""font-family:'ABC-TEXT-05'; font-size:20pt"">á</span></shape>" &
         "<shape type=""wordart"" style=""font-family:'Khek Anlongvill'; font-size:30pt"">kS</shape>" &
+        "<shape type=""textbox""><span style=""" & Limon & """>k</span><span style=""font-family:'ABC-TEXT-05'; font-size:20pt"">k</span></shape>" &
         "<chart><title style=""" & Limon & """>´</title><axis type=""value"" style=""" & Limon & """>´</axis></chart>" &
-        "</sheet></workbook>"
+        "</sheet><sheet name=""Sheet2""><cell ref=""A1"">x</cell></sheet>" &
+        "<sheet name=""Sheet3""><shape type=""textbox""><span style=""" & Limon & """>k</span></shape></sheet></workbook>"
 
     Private Shared Function Open(xml As String) As Excel.Application
         Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xls")
@@ -38,7 +43,8 @@ Public Class ExcelConversionTest
     <Fact>
     Public Sub ConvertSavesAConvertedCopyAndLeavesTheSource()
         Dim copy As String = ConvertOpenFile("OFFICE_STANDIN_EXCEL", "book.xls", Source, Function() New WordAutomation.Form1())
-        Dim ws As Excel.Worksheet = New Excel.ApplicationClass().Workbooks.Open(copy).Worksheets(1)
+        Dim book As Excel.Workbook = New Excel.ApplicationClass().Workbooks.Open(copy)
+        Dim ws As Excel.Worksheet = book.Worksheets(1)
         AssertRun(ws.Range("A1"), "ថ្ងៃខែឆ្នាំកំណើត", "Khmer Kep", 10)
         AssertRun(ws.Range("A2").Characters(1, 5), "ខ្ញុំ", "Khmer Kep", 10)
         AssertRun(ws.Range("A2").Characters(6, 3), " = ", "Arial", 11)
@@ -46,6 +52,12 @@ Public Class ExcelConversionTest
         AssertRun(ws.Range("B1"), "បា", "Khmer Kep", 8)
         AssertRun(ws.Range("B2"), "កាំ", "Khmer Kep", 14)
         AssertRun(ws.Range("C1"), "2026", "Khmer Kep", 8)
+        Assert.Equal({True, False}, {ws.Range("A3").Characters(1, 5).Font.Bold, ws.Range("A3").Characters(6, 5).Font.Bold})
+        AssertRun(ws.Range("A4"), "ខ្ញុំខ្ញុំ", "Khmer Kep", 10)
+        AssertRun(ws.Comments(2).Shape.TextFrame.Characters(2, 1), "ក", "Khmer Mool", 10)
+        AssertRun(ws.Shapes(3).TextFrame.Characters(2, 1), "ក", "Khmer Kep", 12)
+        Assert.Equal(-4142, ws.Shapes(3).TextFrame.Characters(2, 1).Font.Underline)
+        AssertRun(book.Worksheets(3).Shapes(1).TextFrame, "ក", "Khmer Kep", 10)
         AssertRun(ws.Comments(1).Shape.TextFrame, "ខ្ញុំ", "Khmer Kep", 10)
         AssertRun(ws.Shapes(1).TextFrame, "បា", "Khmer Kep", 12)
         Assert.Equal({-4142, -4142}, {ws.Shapes(1).TextFrame.Font.Underline, ws.Comments(1).Shape.TextFrame.Font.Underline})
@@ -62,6 +74,20 @@ Public Class ExcelConversionTest
         Dim ws As Excel.Worksheet = New Excel.ApplicationClass().Workbooks.Open(copy).Worksheets(1)
         Assert.Equal("Sheet1", ws.Name)
         AssertRun(ws.Range("A1"), "ខ្ញុំ", "Khmer Kep", 10)
+    End Sub
+
+    <Fact>
+    Public Sub AWorkbookThatCannotBeOpenedIsReported()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xls")
+        IO.File.WriteAllText(file, "not a workbook")
+        Dim form As New WordAutomation.Form1()
+        RunForm(form, Sub()
+                          form.txtBrowse.Text = file
+                          form.txtSaveAs.Text = file & "(Unicode).xls"
+                          Click(form, "btnConvert")
+                      End Sub)
+        Assert.Single(Messages)
+        Assert.NotEqual("Conversion completed!", Messages(0))
     End Sub
 
     <Theory>
@@ -91,11 +117,11 @@ Public Class ExcelConversionTest
     End Sub
 
     ''' <summary>
-    ''' A run ends where the Unicode font, the colour, bold, italic or underline changes, or where
-    ''' the family does; legacy fonts that map to one Unicode font stay one run.
+    ''' A run ends where the legacy font, the colour, bold, italic or underline changes, so that
+    ''' its font name can be read.
     ''' </summary>
     <Theory>
-    <InlineData("font-family:'Limon S2'", 4)>
+    <InlineData("font-family:'Limon S2'", 2)>
     <InlineData("font-family:'Limon R1'", 2)>
     <InlineData("font-family:'Limon S1'; font-weight:bold", 2)>
     <InlineData("font-family:'Limon S1'; color:#FF0000", 2)>
