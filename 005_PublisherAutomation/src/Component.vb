@@ -268,8 +268,9 @@ Module Component
     End Sub
 
     ''' <summary>
-    ''' Returns the length of the run from parIndexFrom that keeps the same legacy font family,
-    ''' mapped font, colour, bold, italic and underline, stopping at a line break or tab.
+    ''' Returns the length of the run from parIndexFrom that keeps the same legacy font, so that
+    ''' its font name can be read, colour, bold, italic and underline, stopping at a line break or
+    ''' tab.
     ''' </summary>
     Public Function SLength(ByVal parText As Publisher.TextRange, ByVal parIndexFrom As Integer) As Integer
         If Terminate Then Exit Function
@@ -296,14 +297,14 @@ Module Component
 
         Select Case Left(iCharacter.Font.Name, 4)
             Case "Limo"   'Limon font scope
-                strFont = generateFontName(iCharacter.Font.Name)
+                strFont = iCharacter.Font.Name
                 iLoop = iLoop + 1
                 While iLoop <= parText.Length 'looping to search any character in the word
 
                     iCharacter = parText.Characters(iLoop, 1)
                     If iCharacter.Text = vbCrLf Or iCharacter.Text = vbTab Then Return iLoop - parIndexFrom
 
-                    If strFont <> generateFontName(iCharacter.Font.Name) Then
+                    If strFont <> iCharacter.Font.Name Then
                         Return iLoop - parIndexFrom
                     Else
 
@@ -332,14 +333,14 @@ Module Component
 
 
             Case "ABC-"
-                strFont = generateFontName(iCharacter.Font.Name)
+                strFont = iCharacter.Font.Name
                 iLoop = iLoop + 1
                     While iLoop <= parText.Length 'looping to search any character in the word
 
                         iCharacter = parText.Characters(iLoop, 1)
                         If iCharacter.Text = vbCrLf Or iCharacter.Text = vbTab Then Return iLoop - parIndexFrom
 
-                        If strFont <> generateFontName(iCharacter.Font.Name) Then
+                        If strFont <> iCharacter.Font.Name Then
                             Return iLoop - parIndexFrom
                         Else
 
@@ -365,14 +366,14 @@ Module Component
                     End While
 
                 Case "Khek"
-                    strFont = generateFontName(iCharacter.Font.Name)
+                    strFont = iCharacter.Font.Name
                     iLoop = iLoop + 1
                     While iLoop <= parText.Length 'looping to search any character in the word
 
                         iCharacter = parText.Characters(iLoop, 1)
                         If iCharacter.Text = vbCrLf Or iCharacter.Text = vbTab Then Return iLoop - parIndexFrom
 
-                        If strFont <> generateFontName(iCharacter.Font.Name) Then
+                        If strFont <> iCharacter.Font.Name Then
                             Return iLoop - parIndexFrom
                         Else
 

@@ -13,7 +13,8 @@ Public Class PublisherConversionTest
         "<group><shape><span style=""font-family:'Khek Wat Sangker'; font-size:20pt"">kS</span></shape>" &
         "<group><shape><span style=""font-family:'ABC-TEXT-05A'; font-size:20pt"">ka</span></shape></group></group>" &
         "<table><row><cell><span style=""font-family:Arial; font-size:12pt"">x</span><span style=""font-family:'ABC-TEXT-05'; font-size:30pt"">á</span></cell><cell>plain</cell></row></table>" &
-        "<wordart style=""font-family:'Khek Anlongvill'; font-size:40pt"">kS</wordart></page></publication>"
+        "<wordart style=""font-family:'Khek Anlongvill'; font-size:40pt"">kS</wordart>" &
+        "<shape><span style=""font-family:'Limon S1'; font-size:20pt"">´</span><span style=""font-family:'Limon S2'; font-size:20pt"">´</span></shape></page></publication>"
 
     Private Shared Sub AssertRun(r As Publisher.TextRange, text As String, font As String, size As Single)
         Assert.Equal({text, font, CStr(size), CStr(size)}, {r.Text, r.Font.Name, CStr(r.Font.Size), CStr(r.Font.SizeBi)})
@@ -40,6 +41,7 @@ Public Class PublisherConversionTest
         AssertRun(shapes.Shapes(3).Table.Cells(1).TextRange.Characters(2, 2), "បា", "Khmer Kep", 18)
         Assert.Equal("plain" & vbCr, shapes.Shapes(3).Table.Cells(2).TextRange.Text)
         Assert.Equal({"កាំ", "Khmer Kep"}, {shapes.Shapes(4).TextEffect.Text, shapes.Shapes(4).TextEffect.FontName})
+        AssertRun(shapes.Shapes(5).TextFrame.TextRange.Characters(1, 10), "ខ្ញុំខ្ញុំ", "Khmer Kep", 10)
     End Sub
 
     ''' <summary>
@@ -116,11 +118,11 @@ Public Class PublisherConversionTest
     End Sub
 
     ''' <summary>
-    ''' A run ends where the Unicode font, the family, the colour, bold, italic or underline
-    ''' changes, and before a tab or a paragraph mark, which then leaves the legacy font.
+    ''' A run ends where the legacy font, the colour, bold, italic or underline changes, and
+    ''' before a tab or a paragraph mark, which then leaves the legacy font.
     ''' </summary>
     <Theory>
-    <InlineData("Limon S1", "Limon S2", 4)>
+    <InlineData("Limon S1", "Limon S2", 2)>
     <InlineData("Limon S1", "Limon F1", 2)>
     <InlineData("Limon S1; font-style:italic", "Limon S1", 2)>
     <InlineData("ABC-TEXT-05", "ABC-TEXT-05; color:#00FF00", 2)>
