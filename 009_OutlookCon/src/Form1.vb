@@ -44,7 +44,7 @@ Public Class Form1
     Private Sub btnconvert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnconvert.Click
         Try
             Me.btnconvert.Enabled = False
-            ' temp.htm must already exist here, or Open fails and wdoc stays Nothing.
+            ' temp.htm must already exist here; if Open fails, the error is shown and the run ends.
             FName = "C:\Temp\temp.htm"
             wapp = New word.ApplicationClass
             ' This keeps Word dialogs from blocking Open and SaveAs.
@@ -54,6 +54,7 @@ Public Class Form1
 
         Catch ex As Exception
             MsgBox(ex.ToString)
+            Exit Sub
         End Try
 
 
@@ -76,6 +77,9 @@ Public Class Form1
             System.IO.Directory.SetCurrentDirectory("C:\Program Files\IxdeTec\UnicodeConversionSetup")
             convert(wdoc)
         Catch ex As Exception
+            ' The mail keeps its body: nothing unconverted is written back or called completed.
+            MsgBox(ex.Message, vbCritical)
+            Exit Sub
         End Try
 
         Try
@@ -131,6 +135,8 @@ Public Class Form1
         On Error Resume Next
         skip = True
         MsgBox("Conversion aborted.", vbExclamation)
+        wdoc.Close()
+        wapp.Quit()
         If System.IO.File.Exists(FName) = True Then
             Kill("c:\Temp\temp.htm")
             System.IO.Directory.Delete("C:\Temp\temp_files", True)

@@ -1644,7 +1644,9 @@ Module conversion
         System.Windows.Forms.Application.DoEvents()
 
         ' The font name set above is passed to the converter together with the text; output is
-        ' overwritten on every call.
+        ' overwritten on every call, first with the text itself, so a failed conversion gives it
+        ' back as it was rather than an earlier call's output.
+        output = fs
         output = cc.toUnicode(fs)
 
         Return output.sentence
@@ -1679,11 +1681,10 @@ Module conversion
                     System.Windows.Forms.Application.DoEvents()
                     Inlineshape.Range.Font.Name = "Arial"
                     Inlineshape.Range.SetRange(Inlineshape.Range.Start, Inlineshape.Range.End)
-                    Inlineshape.Range.Text = "  "
                     Inlineshape.Range.Font.Name = "Arial"
 
-                    ' The cancel check runs after this shape's range has already been set to Arial
-                    ' and replaced with two spaces, so cancelling still changes the current shape.
+                    ' The cancel check runs after this shape's range has already been set to Arial,
+                    ' so cancelling still changes the current shape.
                     If skip Then
                         Exit For
                     End If
