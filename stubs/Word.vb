@@ -464,6 +464,12 @@ Namespace Microsoft.Office.Interop.Word
                 Return New Range(doc, r.StoryOf, r.Start + index - 1, r.Start + index)
             End Get
         End Property
+
+        Public ReadOnly Property Last As Range
+            Get
+                Return Item(Count)
+            End Get
+        End Property
     End Class
 
     Public Class ParagraphFormat
@@ -605,8 +611,9 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     ''' <summary>
-    ''' Finds runs of formatting (the text to find is empty). The search starts at the range's
-    ''' start, or after it when the range is the last match; a match moves the range onto it.
+    ''' Finds runs of formatting (the text to find is empty, so, as in Word, nothing is found unless
+    ''' Format is on). The search starts at the range's start, or after it when the range is the
+    ''' last match; a match moves the range onto it.
     ''' </summary>
     Public Class Find
         Private ReadOnly r As Range
@@ -631,6 +638,7 @@ Namespace Microsoft.Office.Interop.Word
         End Function
 
         Public Function Execute(Optional FindText As Object = Nothing, Optional Forward As Object = Nothing) As Boolean
+            If Not Format Then Found = False : Return False
             Dim from As Integer = If(r.Start = r.FoundStart AndAlso r.End = r.FoundEnd, r.End, r.Start)
             Dim run As Integer() = r.StoryOf.NextRun(from, AddressOf Fits)
             If run Is Nothing AndAlso Wrap = WdFindWrap.wdFindContinue Then run = r.StoryOf.NextRun(0, AddressOf Fits)

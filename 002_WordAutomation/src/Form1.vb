@@ -365,6 +365,8 @@ Public Class Form1
                         Else
                         End If
                     Next
+                    ' None of them is the browsed document: it is opened, as below.
+                    If wdoc Is Nothing Then wdoc = wapp.Documents.Open(OFName)
 
                 Else
                     If txtBrowse.Text = CType(wapp.ActiveDocument, Word.Document).FullName Then
@@ -411,6 +413,9 @@ Public Class Form1
                     wdoc.SaveAs(txtSaveAs.Text, , False, "", True, "", False, False, False, False, False)
                     OFName = txtSaveAs.Text
                 Else
+                    btnConvert.Text = "Convert to Unicode"
+                    btnBrowse.Enabled = True
+                    btnSaveAs.Enabled = True
                     Exit Sub
                 End If
 
@@ -427,9 +432,9 @@ Public Class Form1
                 wdoc.Save()
 
             Catch ex As Exception
-
+                MsgBox(ex.Message, 16)
             End Try
-            ' The UI is reset whether or not the run succeeded, because the Catch above is empty.
+            ' The UI is reset whether or not the run succeeded, after the Catch above reports a failure.
             btnConvert.Text = "Convert to Unicode"
             btnBrowse.Enabled = True
             btnSaveAs.Enabled = True
@@ -469,7 +474,7 @@ Public Class Form1
             Else
                 txtBrowse.Text = wdoc.FullName
                 txtSaveAs.Text = txtBrowse.Text.Insert(txtBrowse.Text.LastIndexOf("."), "(Unicode)")
-                OFName = txtSaveAs.Text
+                OFName = txtBrowse.Text
             End If
 
         Catch ex As Exception
@@ -538,12 +543,11 @@ Public Class Form1
 
             f.ClearFormatting()
             f.Font.Name = strfont
+            f.format = True
             ' wdFindContinue wraps past the end. The same-position check below is what ends the
             ' loop once a match repeats.
             f.Wrap = Word.WdFindWrap.wdFindContinue
             f.Execute(findtext:="", forward:=True)
-
-            f.format = True
 
             If f.Found = True Then
                 ' Finding the same span twice in a row means the search has made no progress, so
@@ -569,14 +573,14 @@ Public Class Form1
                         ' If the match ends with a paragraph mark, the mark is formatted on its
                         ' own and cut off the range. Replacing wrng.Text then cannot remove the
                         ' paragraph break.
-                        Dim wrr As Word.Range = wdoc.Range(endpoint - 1, endpoint)
+                        Dim wrr As Word.Range = wrng.Characters.Last
                         If wrr.Text = vbCr Then
                             hasText = Not (wdoc.Range().Text Is Nothing)
                             If hasText Then
-                                Dim wrr2 As Word.Range = wdoc.Range(endpoint - 1, endpoint)
+                                Dim wrr2 As Word.Range = wrng.Characters.Last
                                 wrr2.Font.Name = ChangeToFont
-                                wdoc.Range(endpoint - 1, endpoint).Font.SizeBi = wrng.Font.sizeBi * ChangeToSize
-                                wdoc.Range(endpoint - 1, endpoint).Font.Size = wrng.Font.size * ChangeToSize
+                                wrng.Characters.Last.Font.SizeBi = wrng.Font.sizeBi * ChangeToSize
+                                wrng.Characters.Last.Font.Size = wrng.Font.size * ChangeToSize
                                 wrng.SetRange(stpoint, endpoint - 1)
                             End If
                         End If
@@ -1564,6 +1568,8 @@ Public Class Form1
         fs.sentence = str
 
         Application.DoEvents()
+        ' A failed conversion gives the text back as it was, not an earlier call's output.
+        output = fs
         output = cc.toUnicode(fs)
 
 

@@ -1313,13 +1313,13 @@ Module conversion
             System.Windows.Forms.Application.DoEvents()
             rngFind.ClearFormatting()
             rngFind.Font.Name = strfont
+            rngFind.format = True
             rngFind.Wrap = Word.WdFindWrap.wdFindContinue
             ' An empty FindText with formatting criteria matches on font alone. When it succeeds,
             ' Word moves wrng onto the matched run, which is why the following lines read
             ' wrng.start and wrng.end as the found text.
             rngFind.Execute(FindText:="", Forward:=True)
 
-            rngFind.format = True
             If rngFind.Found <> True Then
                 Exit Do
             End If
@@ -1356,11 +1356,11 @@ Module conversion
                     ' When the matched run ends in a paragraph mark, that last character gets the
                     ' new font and scaled size on its own range, separately from the text
                     ' conversion below.
-                    If wdoc.Range(findEnd - 1, findEnd).Text = Chr(13) Then
+                    If wrng.Characters.Last.Text = Chr(13) Then
                         ConvFont = Not wdoc.Range.Text Is Nothing
                         If ConvFont = True Then
-                            wdoc.Range(findEnd - 1, findEnd).Font.Name = ChangeToFont
-                            wdoc.Range(findEnd - 1, findEnd).Font.Size = wrng.Font.Size * ChangeToSize
+                            wrng.Characters.Last.Font.Name = ChangeToFont
+                            wrng.Characters.Last.Font.Size = wrng.Font.Size * ChangeToSize
                             wdoc.Range.SetRange(findStart, findEnd)
 
                         End If

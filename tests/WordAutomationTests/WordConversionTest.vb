@@ -1,3 +1,4 @@
+Imports System.IO
 Imports Word = Microsoft.Office.Interop.Word
 
 ''' <summary>
@@ -65,5 +66,57 @@ Public Class WordConversionTest
         AssertRun(doc.Range(wordArt.Range.End + 1, doc.Content.End), "ខ្ញុំ" & vbCr, "Khmer Kep", 10)
         Dim shape As Word.TextEffect = doc.Shapes(1).TextEffect
         Assert.Equal({"កាំ", "Khmer Kep", "30"}, {shape.Text, shape.FontName, CStr(shape.FontSize)})
+    End Sub
+
+    ''' <summary>
+    ''' A header paragraph whose mark is in the legacy font: the mark is formatted in the header,
+    ''' not at the same offset of the body.
+    ''' </summary>
+    <Fact>
+    Public Sub AParagraphMarkIsFormattedInItsOwnStory()
+        Dim doc As Word.Document = ConvertOpenDocument(
+            "<html><body><div class=""header""><p style=""font-family:'Limon S1'; font-size:20pt""><span style=""font-family:'Limon S1'; font-size:20pt"">éf¶</span></p></div>" &
+            "<p style=""font-family:Arial; font-size:12pt""><span style=""font-family:Arial; font-size:12pt"">abc</span></p></body></html>")
+        AssertRun(doc.Range(0, 4), "abc" & vbCr, "Arial", 12)
+        AssertRun(doc.Sections(1).Headers(1).Range, "ថ្ងៃ" & vbCr, "Khmer Kep", 10)
+    End Sub
+
+    ''' <summary>
+    ''' Word, which held the document at load, is closed before Convert: the browsed document is
+    ''' opened and converted into the proposed copy.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertOpensTheSourceWhenWordWasClosedAfterLoad()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Dim src As String = Path.Combine(dir, "letter.html")
+        File.WriteAllText(src, "<html><body><p><span style=""font-family:'Limon S1'; font-size:20pt"">´</span></p></body></html>")
+        Environment.SetEnvironmentVariable("OFFICE_STANDIN_WORD", src)
+        Dim form As New WordAutomation.Form1()
+        RunForm(form, Sub()
+                          Environment.SetEnvironmentVariable("OFFICE_STANDIN_WORD", Nothing)
+                          Click(form, "btnConvert")
+                      End Sub)
+        AssertRun(New Word.Application().Documents.Open(Path.Combine(dir, "letter(Unicode).html")).Range(0, 5), "ខ្ញុំ", "Khmer Kep", 10)
+    End Sub
+
+    ''' <summary>
+    ''' A copy that can't be saved, and no overwrite: the form is ready for another try.
+    ''' </summary>
+    <Fact>
+    Public Sub DecliningTheOverwriteAfterAFailedSaveResetsTheForm()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".html")
+        IO.File.WriteAllText(file, Source)
+        Environment.SetEnvironmentVariable("OFFICE_STANDIN_WORD", file)
+        Dim form As New WordAutomation.Form1()
+        Try
+            RunForm(form, Sub()
+                              form.txtSaveAs.Text = Path.Combine(file & ".missing", "letter(Unicode).html")
+                              Click(form, "btnConvert")
+                          End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("OFFICE_STANDIN_WORD", Nothing)
+        End Try
+        Assert.Equal({"Convert to Unicode", "True"}, {form.btnConvert.Text, CStr(form.btnBrowse.Enabled)})
     End Sub
 End Class
