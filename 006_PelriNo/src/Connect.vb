@@ -73,7 +73,7 @@ Public Class Connect
                 .Style = MsoButtonStyle.msoButtonCaption
                 .Tag = "Convert to Unicode"
                 .FaceId = 5
-                .OnAction = "!<MyCOMAddin.Connect>"
+                .OnAction = "!<PelriNo.Connect>"
                 .Visible = True
             End With
         End If
@@ -163,8 +163,11 @@ Public Class Connect
                 Else
                     ' Output mode replaces any temp.htm left by an earlier run.
                     FileOpen(1, "C:\Temp\temp.htm", OpenMode.Output, OpenAccess.Write)
-                    Print(1, applicationObject.ActiveExplorer.Selection.Item(1).HTMLBody)
-                    FileClose(1)
+                    Try
+                        Print(1, applicationObject.ActiveExplorer.Selection.Item(1).HTMLBody)
+                    Finally
+                        FileClose(1)
+                    End Try
                     ' olDiscard closes the opened message without saving or prompting.
                     applicationObject.ActiveInspector.Close(Outlook.OlInspectorClose.olDiscard)
 

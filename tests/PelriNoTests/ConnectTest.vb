@@ -24,7 +24,7 @@ Public Class ConnectTest
         addIn.OnConnection(app, ext_ConnectMode.ext_cm_AfterStartup, Nothing, custom)
         Assert.Equal({Caption}, Captions(app.CommandBars))
         Dim button As CommandBarButton = app.CommandBars("Standard").Controls(Caption)
-        Assert.Equal({"Convert to Unicode", "!<MyCOMAddin.Connect>"}, {button.Tag, button.OnAction})
+        Assert.Equal({"Convert to Unicode", "!<PelriNo.Connect>"}, {button.Tag, button.OnAction})
 
         addIn.OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, custom)
         Assert.Equal({Caption}, Captions(app.CommandBars))
