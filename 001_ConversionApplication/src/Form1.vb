@@ -43,17 +43,19 @@ Public Class Form1
         End Try
     End Function
     ''' <summary>
-    ''' A failure is reported here by message box and is not passed back to the caller.
+    ''' A failure is reported here by message box and returns False to the caller.
     ''' </summary>
-    Private Sub writeToFile(ByVal fileWrite As String, ByVal output As String)
+    Private Function writeToFile(ByVal fileWrite As String, ByVal output As String) As Boolean
         Try
             Dim sw As New StreamWriter(fileWrite)
             sw.Write(output)
             sw.Close()
+            Return True
         Catch
             MsgBox("The destination file does not exist...")
+            Return False
         End Try
-    End Sub
+    End Function
     Private Function checkFilesExist() As Boolean
         If OpenFileDialog2.CheckFileExists = False Then
             MsgBox("The source file does not exists.")
@@ -74,8 +76,7 @@ Public Class Form1
         ' Both an unreadable source and an empty file give "", so no conversion or write happens.
         If input.sentence <> "" Then
             Dim output As ConversionAssembly.FormatString = cc.toUnicode(input)
-            writeToFile(tbUniFile.Text, output.sentence)
-            MsgBox("Convert successful...")
+            If writeToFile(tbUniFile.Text, output.sentence) Then MsgBox("Convert successful...")
         End If
     End Sub
     Private Sub radioLimon_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radioLimon.CheckedChanged
@@ -105,10 +106,10 @@ Public Class Form1
         Dim deli As String
         Dim words As String() = Nothing
         deli = "."
-        ' Only the text before the first dot is kept. For example, "C:\docs\a.txt" gives
-        ' "C:\docs\a".
+        ' Only the text before the last dot is kept. For example, "C:\docs.v2\a.txt" gives
+        ' "C:\docs.v2\a".
         words = filename.Split(deli)
-        Return words(0)
+        Return String.Join(deli, words, 0, Math.Max(1, words.Length - 1))
     End Function
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
