@@ -121,6 +121,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         Public Sub Save()
+            If Not App.Workbooks.List.Contains(Me) Then Throw New InvalidOperationException("The workbook is closed.")
             Write(FullName)
         End Sub
 

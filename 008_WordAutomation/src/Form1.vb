@@ -131,9 +131,9 @@ Partial Public Class Form1
                     xlBook = xlApp.Workbooks.Open(txtBrowse.Text)
                 End If
             End If
-            ' Check if the saveas file is already open then close it
+            ' Check if the saveas file is already open then close it, unless it is the source
             For Each aBook In xlApp.Workbooks
-                If aBook.FullName = txtSaveAs.Text Then
+                If aBook.FullName = txtSaveAs.Text And txtSaveAs.Text <> txtBrowse.Text Then
                     aBook.Close()
                     Exit For
                 End If

@@ -76,6 +76,27 @@ Public Class ExcelConversionTest
         AssertRun(ws.Range("A1"), "ខ្ញុំ", "Khmer Kep", 10)
     End Sub
 
+    ''' <summary>
+    ''' With the source chosen as the target, the open source is converted in place instead of
+    ''' being closed before its SaveAs.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertingWithTheSourceAsTargetConvertsItInPlace()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xls")
+        IO.File.WriteAllText(file, "<workbook><sheet name=""Sheet1""><cell ref=""A1"" style=""" & Limon & """>´</cell></sheet></workbook>")
+        Environment.SetEnvironmentVariable("OFFICE_STANDIN_EXCEL", file)
+        Try
+            Dim form As New WordAutomation.Form1()
+            RunForm(form, Sub()
+                              form.txtSaveAs.Text = form.txtBrowse.Text
+                              Click(form, "btnConvert")
+                          End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("OFFICE_STANDIN_EXCEL", Nothing)
+        End Try
+        AssertRun(New Excel.ApplicationClass().Workbooks.Open(file).Worksheets(1).Range("A1"), "ខ្ញុំ", "Khmer Kep", 10)
+    End Sub
+
     <Fact>
     Public Sub AWorkbookThatCannotBeOpenedIsReported()
         Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xls")
