@@ -62,4 +62,23 @@ Friend Module FormDriver
         Assert.Equal(source, File.ReadAllText(src))
         Return copy
     End Function
+
+    ''' <summary>
+    ''' Converts file into target with the form's Convert button, as a document that the stand-in
+    ''' application that the variable names has open, or as one that the user browsed to; browsed,
+    ''' when given, sets what the form's Browse button would.
+    ''' </summary>
+    Friend Sub ConvertInto(variable As String, file As String, open As Boolean, target As String, form As Form, Optional browsed As Action = Nothing)
+        If open Then Environment.SetEnvironmentVariable(variable, file)
+        Try
+            RunForm(form, Sub()
+                              form.Controls.Find("txtBrowse", True)(0).Text = file
+                              form.Controls.Find("txtSaveAs", True)(0).Text = target
+                              browsed?.Invoke()
+                              Click(form, "btnConvert")
+                          End Sub)
+        Finally
+            Environment.SetEnvironmentVariable(variable, Nothing)
+        End Try
+    End Sub
 End Module

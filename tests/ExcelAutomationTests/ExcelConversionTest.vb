@@ -84,16 +84,7 @@ Public Class ExcelConversionTest
     Public Sub ConvertingWithTheSourceAsTargetConvertsItInPlace()
         Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xls")
         IO.File.WriteAllText(file, "<workbook><sheet name=""Sheet1""><cell ref=""A1"" style=""" & Limon & """>´</cell></sheet></workbook>")
-        Environment.SetEnvironmentVariable("OFFICE_STANDIN_EXCEL", file)
-        Try
-            Dim form As New WordAutomation.Form1()
-            RunForm(form, Sub()
-                              form.txtSaveAs.Text = form.txtBrowse.Text
-                              Click(form, "btnConvert")
-                          End Sub)
-        Finally
-            Environment.SetEnvironmentVariable("OFFICE_STANDIN_EXCEL", Nothing)
-        End Try
+        ConvertInto("OFFICE_STANDIN_EXCEL", file, True, file, New WordAutomation.Form1())
         AssertRun(New Excel.ApplicationClass().Workbooks.Open(file).Worksheets(1).Range("A1"), "ខ្ញុំ", "Khmer Kep", 10)
     End Sub
 
@@ -101,12 +92,7 @@ Public Class ExcelConversionTest
     Public Sub AWorkbookThatCannotBeOpenedIsReported()
         Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xls")
         IO.File.WriteAllText(file, "not a workbook")
-        Dim form As New WordAutomation.Form1()
-        RunForm(form, Sub()
-                          form.txtBrowse.Text = file
-                          form.txtSaveAs.Text = file & "(Unicode).xls"
-                          Click(form, "btnConvert")
-                      End Sub)
+        ConvertInto("OFFICE_STANDIN_EXCEL", file, False, file & "(Unicode).xls", New WordAutomation.Form1())
         Assert.Single(Messages)
         Assert.NotEqual("Conversion completed!", Messages(0))
     End Sub

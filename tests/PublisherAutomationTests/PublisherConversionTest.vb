@@ -74,23 +74,14 @@ Public Class PublisherConversionTest
     End Sub
 
     ''' <summary>
-    ''' Converts file into target with the form, as a publication that Publisher has open or as one
-    ''' that the user browsed to.
+    ''' Converts file into target, with the flags that Browse sets.
     ''' </summary>
     Private Shared Sub RunOn(file As String, open As Boolean, target As String)
-        If open Then Environment.SetEnvironmentVariable("OFFICE_STANDIN_PUBLISHER", file)
-        Try
-            Dim form As New Automation()
-            RunForm(form, Sub()
-                              form.txtBrowse.Text = file
-                              form.txtSaveAs.Text = target
-                              hasActiveApplication = True
-                              hasActiveDocument = True
-                              Click(form, "btnConvert")
-                          End Sub)
-        Finally
-            Environment.SetEnvironmentVariable("OFFICE_STANDIN_PUBLISHER", Nothing)
-        End Try
+        ConvertInto("OFFICE_STANDIN_PUBLISHER", file, open, target, New Automation(),
+                    Sub()
+                        hasActiveApplication = True
+                        hasActiveDocument = True
+                    End Sub)
     End Sub
 
     <Theory>

@@ -107,16 +107,8 @@ Public Class WordConversionTest
     Public Sub DecliningTheOverwriteAfterAFailedSaveResetsTheForm()
         Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".html")
         IO.File.WriteAllText(file, Source)
-        Environment.SetEnvironmentVariable("OFFICE_STANDIN_WORD", file)
         Dim form As New WordAutomation.Form1()
-        Try
-            RunForm(form, Sub()
-                              form.txtSaveAs.Text = Path.Combine(file & ".missing", "letter(Unicode).html")
-                              Click(form, "btnConvert")
-                          End Sub)
-        Finally
-            Environment.SetEnvironmentVariable("OFFICE_STANDIN_WORD", Nothing)
-        End Try
+        ConvertInto("OFFICE_STANDIN_WORD", file, True, Path.Combine(file & ".missing", "letter(Unicode).html"), form)
         Assert.Equal({"Convert to Unicode", "True"}, {form.btnConvert.Text, CStr(form.btnBrowse.Enabled)})
     End Sub
 End Class
