@@ -39,6 +39,16 @@ Namespace Microsoft.Office.Interop.Excel
         Public Property ScreenUpdating As Boolean = True
         Friend Active As Workbook
 
+        Public Sub New()
+            Running.Add(Me)
+        End Sub
+
+        Public Sub Quit()
+            Workbooks.List.Clear()
+            Active = Nothing
+            Running.Remove(Me)
+        End Sub
+
         Public ReadOnly Property ActiveWorkbook As Workbook
             Get
                 Return Active

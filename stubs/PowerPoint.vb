@@ -19,6 +19,16 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Property Visible As MsoTriState
         Friend Active As Presentation
 
+        Public Sub New()
+            Running.Add(Me)
+        End Sub
+
+        Public Sub Quit()
+            Presentations.List.Clear()
+            Active = Nothing
+            Running.Remove(Me)
+        End Sub
+
         Public ReadOnly Property ActivePresentation As Presentation
             Get
                 If Active Is Nothing Then Throw New InvalidOperationException("No presentation is open.")

@@ -30,6 +30,15 @@ Namespace Microsoft.Office.Interop.Publisher
         Public ReadOnly Property Documents As New Items(Of Document)
         Public Property ScreenUpdating As Boolean = True
 
+        Public Sub New()
+            Running.Add(Me)
+        End Sub
+
+        Public Sub Quit()
+            Documents.List.Clear()
+            Running.Remove(Me)
+        End Sub
+
         Public ReadOnly Property ActiveDocument As Document
             Get
                 If Documents.Count = 0 Then Throw New InvalidOperationException("No publication is open.")

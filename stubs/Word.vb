@@ -53,9 +53,14 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
+        Public Sub New()
+            Running.Add(Me)
+        End Sub
+
         Public Sub Quit(Optional SaveChanges As Object = Nothing, Optional OriginalFormat As Object = Nothing, Optional RouteDocument As Object = Nothing) Implements _Application.Quit
             Documents.List.Clear()
             Active = Nothing
+            Running.Remove(Me)
         End Sub
     End Class
 

@@ -33,6 +33,22 @@ Friend Module FormDriver
         answer.Stop()
     End Sub
 
+    ''' <summary>
+    ''' Quits the stand-in applications of this kind that earlier tests started, as a new start
+    ''' of the program finds none running.
+    ''' </summary>
+    Friend Sub QuitRunning(kind As String)
+        Do
+            Dim app As Object
+            Try
+                app = GetObject(, kind & ".Application")
+            Catch ex As Exception
+                Return
+            End Try
+            app.Quit()
+        Loop
+    End Sub
+
     Friend Function Click(form As Form, name As String) As Control
         Dim c As Control = form.Controls.Find(name, True)(0)
         CType(c, Button).PerformClick()

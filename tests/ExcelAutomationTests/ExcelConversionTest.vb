@@ -7,6 +7,10 @@ Imports Excel = Microsoft.Office.Interop.Excel
 ''' rules that the conversion rests on.
 ''' </summary>
 Public Class ExcelConversionTest
+    Public Sub New()
+        QuitRunning("Excel")
+    End Sub
+
     Private Const Limon As String = "font-family:'Limon S1'; font-size:20pt"
 
     Private Const Source As String =
@@ -86,6 +90,24 @@ Public Class ExcelConversionTest
         IO.File.WriteAllText(file, "<workbook><sheet name=""Sheet1""><cell ref=""A1"" style=""" & Limon & """>´</cell></sheet></workbook>")
         ConvertInto("OFFICE_STANDIN_EXCEL", file, True, file, New WordAutomation.Form1())
         AssertRun(New Excel.ApplicationClass().Workbooks.Open(file).Worksheets(1).Range("A1"), "ខ្ញុំ", "Khmer Kep", 10)
+    End Sub
+
+    ''' <summary>
+    ''' A second conversion in the same window attaches to the Excel that the first one started,
+    ''' and overwrites an existing target.
+    ''' </summary>
+    <Fact>
+    Public Sub ASecondConversionInTheSameWindowConvertsToo()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xls")
+        IO.File.WriteAllText(file, "<workbook><sheet name=""Sheet1""><cell ref=""A1"" style=""" & Limon & """>´</cell></sheet></workbook>")
+        IO.File.WriteAllText(file & "2.xls", "<workbook><sheet name=""Old""><cell ref=""A1"">old</cell></sheet></workbook>")
+        Dim form As New WordAutomation.Form1()
+        ConvertInto("OFFICE_STANDIN_EXCEL", file, False, file & "1.xls", form)
+        ConvertInto("OFFICE_STANDIN_EXCEL", file, False, file & "2.xls", form)
+        Assert.Equal("Conversion completed!", Messages.Last())
+        For Each copy As String In {file & "1.xls", file & "2.xls"}
+            AssertRun(New Excel.ApplicationClass().Workbooks.Open(copy).Worksheets(1).Range("A1"), "ខ្ញុំ", "Khmer Kep", 10)
+        Next
     End Sub
 
     <Fact>

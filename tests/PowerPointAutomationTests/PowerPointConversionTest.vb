@@ -6,6 +6,10 @@ Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
 ''' that the conversion rests on.
 ''' </summary>
 Public Class PowerPointConversionTest
+    Public Sub New()
+        QuitRunning("PowerPoint")
+    End Sub
+
     Private Const Source As String =
         "<presentation><master><shape><span style=""font-family:'Limon F1'; font-size:40pt"">´</span></shape></master>" &
         "<slide><shape><span style=""font-family:'Limon S1'; font-size:36pt"">éf¶ExqñaMkMeNIt</span><span style=""font-family:Arial; font-size:18pt""> text</span></shape>" &

@@ -6,6 +6,10 @@ Imports Publisher = Microsoft.Office.Interop.Publisher
 ''' that the conversion rests on.
 ''' </summary>
 Public Class PublisherConversionTest
+    Public Sub New()
+        QuitRunning("Publisher")
+    End Sub
+
     Private Const Source As String =
         "<publication><master><header><span style=""font-family:'Limon S1'; font-size:20pt"">´</span></header>" &
         "<footer><span style=""font-family:'Limon R1'; font-size:20pt"">´</span></footer></master>" &

@@ -6,6 +6,10 @@ Imports Word = Microsoft.Office.Interop.Word
 ''' document that the stand-in Word has open, and Convert saves and converts the copy.
 ''' </summary>
 Public Class WordConversionTest
+    Public Sub New()
+        QuitRunning("Word")
+    End Sub
+
     Private Const Source As String =
         "<html><body>" &
         "<div class=""header""><p><span style=""font-family:'Limon S1'; font-size:20pt"">éf¶</span></p></div>" &
@@ -31,7 +35,8 @@ Public Class WordConversionTest
     ''' the converted copy.
     ''' </summary>
     Private Shared Function ConvertOpenDocument(html As String) As Word.Document
-        Return New Word.Application().Documents.Open(ConvertOpenFile("OFFICE_STANDIN_WORD", "letter.html", html, Function() New WordAutomation.Form1()))
+        Dim copy As String = ConvertOpenFile("OFFICE_STANDIN_WORD", "letter.html", html, Function() New WordAutomation.Form1())
+        Return New Word.Application().Documents.Open(copy)
     End Function
 
     <Fact>
