@@ -25,12 +25,12 @@ Partial Class Form1
     Friend WithEvents radioLimon As System.Windows.Forms.RadioButton
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents engineLabel As System.Windows.Forms.Label
-    Friend WithEvents radionABCZS As System.Windows.Forms.RadioButton
+    Friend WithEvents radioABCZS As System.Windows.Forms.RadioButton
     Friend WithEvents OpenFileDialog2 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents tbNonUniFile As System.Windows.Forms.TextBox
     Friend WithEvents tbUniFile As System.Windows.Forms.TextBox
-    Friend WithEvents Button1 As System.Windows.Forms.Button
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents browseBtn As System.Windows.Forms.Button
+    Friend WithEvents saveToBtn As System.Windows.Forms.Button
     Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
@@ -42,7 +42,7 @@ Partial Class Form1
         Me.Label3 = New System.Windows.Forms.Label()
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
-        Me.radionABCZS = New System.Windows.Forms.RadioButton()
+        Me.radioABCZS = New System.Windows.Forms.RadioButton()
         Me.radioKhek = New System.Windows.Forms.RadioButton()
         Me.radioABC = New System.Windows.Forms.RadioButton()
         Me.radioLimon = New System.Windows.Forms.RadioButton()
@@ -51,8 +51,8 @@ Partial Class Form1
         Me.OpenFileDialog2 = New System.Windows.Forms.OpenFileDialog()
         Me.tbNonUniFile = New System.Windows.Forms.TextBox()
         Me.tbUniFile = New System.Windows.Forms.TextBox()
-        Me.Button1 = New System.Windows.Forms.Button()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.browseBtn = New System.Windows.Forms.Button()
+        Me.saveToBtn = New System.Windows.Forms.Button()
         Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog()
         Me.GroupBox1.SuspendLayout()
         Me.SuspendLayout()
@@ -95,7 +95,7 @@ Partial Class Form1
         '
         'GroupBox1
         '
-        Me.GroupBox1.Controls.Add(Me.radionABCZS)
+        Me.GroupBox1.Controls.Add(Me.radioABCZS)
         Me.GroupBox1.Controls.Add(Me.radioKhek)
         Me.GroupBox1.Controls.Add(Me.radioABC)
         Me.GroupBox1.Controls.Add(Me.radioLimon)
@@ -107,13 +107,13 @@ Partial Class Form1
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "Choose the Font of the document"
         '
-        'radionABCZS
+        'radioABCZS
         '
-        Me.radionABCZS.Location = New System.Drawing.Point(280, 32)
-        Me.radionABCZS.Name = "radionABCZS"
-        Me.radionABCZS.Size = New System.Drawing.Size(120, 24)
-        Me.radionABCZS.TabIndex = 3
-        Me.radionABCZS.Text = "ABC Zero SPACE"
+        Me.radioABCZS.Location = New System.Drawing.Point(280, 32)
+        Me.radioABCZS.Name = "radioABCZS"
+        Me.radioABCZS.Size = New System.Drawing.Size(120, 24)
+        Me.radioABCZS.TabIndex = 3
+        Me.radioABCZS.Text = "ABC Zero SPACE"
         '
         'radioKhek
         '
@@ -174,28 +174,28 @@ Partial Class Form1
         Me.tbUniFile.TabIndex = 13
         Me.tbUniFile.Text = ""
         '
-        'Button1
+        'browseBtn
         '
-        Me.Button1.Font = New System.Drawing.Font("Times New Roman", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button1.Location = New System.Drawing.Point(296, 64)
-        Me.Button1.Name = "Button1"
-        Me.Button1.TabIndex = 14
-        Me.Button1.Text = "Browse"
+        Me.browseBtn.Font = New System.Drawing.Font("Times New Roman", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.browseBtn.Location = New System.Drawing.Point(296, 64)
+        Me.browseBtn.Name = "browseBtn"
+        Me.browseBtn.TabIndex = 14
+        Me.browseBtn.Text = "Browse"
         '
-        'Button2
+        'saveToBtn
         '
-        Me.Button2.Font = New System.Drawing.Font("Times New Roman", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button2.Location = New System.Drawing.Point(296, 128)
-        Me.Button2.Name = "Button2"
-        Me.Button2.TabIndex = 15
-        Me.Button2.Text = "Save to"
+        Me.saveToBtn.Font = New System.Drawing.Font("Times New Roman", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.saveToBtn.Location = New System.Drawing.Point(296, 128)
+        Me.saveToBtn.Name = "saveToBtn"
+        Me.saveToBtn.TabIndex = 15
+        Me.saveToBtn.Text = "Save to"
         '
         'Form1
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(7, 31)
         Me.ClientSize = New System.Drawing.Size(576, 285)
-        Me.Controls.Add(Me.Button2)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.saveToBtn)
+        Me.Controls.Add(Me.browseBtn)
         Me.Controls.Add(Me.tbUniFile)
         Me.Controls.Add(Me.tbNonUniFile)
         Me.Controls.Add(Me.engineLabel)

@@ -70,7 +70,6 @@ Public Class Form1
     End Function
 
     Private Sub ConvertBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConvertBtn.Click
-        Dim myCollection As New Collection
         input.sentence = getFileContent(tbNonUniFile.Text)
 
         ' Both an unreadable source and an empty file give "", so no conversion or write happens.
@@ -92,7 +91,7 @@ Public Class Form1
         engineLabel.Text = "Khek Engine"
         input.fontName = "Khek Anlongvill"
     End Sub
-    Private Sub radionABCZS_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radionABCZS.CheckedChanged
+    Private Sub radioABCZS_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radioABCZS.CheckedChanged
         engineLabel.Text = "ABC Zero Space Engine"
         input.fontName = "ABC-FANCY-01A"
     End Sub
@@ -102,7 +101,7 @@ Public Class Form1
         engineLabel.Text = "Limon engine"
     End Sub
 
-    Private Function getFileDirectory(ByVal filename As String) As String
+    Private Function getPathWithoutExtension(ByVal filename As String) As String
         Dim deli As String
         Dim words As String() = Nothing
         deli = "."
@@ -111,43 +110,39 @@ Public Class Form1
         words = filename.Split(deli)
         Return String.Join(deli, words, 0, Math.Max(1, words.Length - 1))
     End Function
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub browseBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles browseBtn.Click
 
-        Dim InputTemp As String = ""
         Dim path As String = tbNonUniFile.Text
-        Dim dir As Char() = path.ToCharArray()
 
         If tbNonUniFile.Text <> "" Then
             ' The path is used as the starting folder only when its second character is a colon,
             ' as in "C:\...".
-            If dir.Length > 1 AndAlso dir(1) = ":" Then
+            If path.Length > 1 AndAlso path(1) = ":" Then
                 OpenFileDialog2.InitialDirectory = path
             End If
         End If
         OpenFileDialog2.Filter = "txt files (*.txt)|*.txt"
         If OpenFileDialog2.ShowDialog() = Windows.Forms.DialogResult.OK Then
             tbNonUniFile.Text = OpenFileDialog2.FileName
-            InputTemp = getFileDirectory(OpenFileDialog2.FileName)
             ' This builds the default output name next to the source, e.g.
             ' "C:\docs\a(Unicode).txt".
-            InputTemp = InputTemp & "(Unicode).txt"
-            tbUniFile.Text = InputTemp
+            tbUniFile.Text = getPathWithoutExtension(OpenFileDialog2.FileName) & "(Unicode).txt"
         End If
 
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub saveToBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles saveToBtn.Click
 
-        Dim InputTemp As String
+        Dim previousFile As String
         SaveFileDialog1.Filter = "txt files (*.txt)|*.txt"
         If tbUniFile.Text <> "" Then
-            InputTemp = tbUniFile.Text
+            previousFile = tbUniFile.Text
             SaveFileDialog1.InitialDirectory = tbUniFile.Text
         End If
 
         ' Cancelling puts back the path that was in the box before the dialog opened.
         If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
-            tbUniFile.Text = InputTemp
+            tbUniFile.Text = previousFile
         Else
             tbUniFile.Text = SaveFileDialog1.FileName
         End If
