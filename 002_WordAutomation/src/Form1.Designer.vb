@@ -25,8 +25,8 @@ Partial Class Form1
     Friend WithEvents SFD As System.Windows.Forms.SaveFileDialog
     Friend WithEvents txtSaveAs As System.Windows.Forms.TextBox
     Friend WithEvents txtBrowse As System.Windows.Forms.TextBox
-    Friend WithEvents lbl2 As System.Windows.Forms.Label
-    Friend WithEvents lbl1 As System.Windows.Forms.Label
+    Friend WithEvents lblFont As System.Windows.Forms.Label
+    Friend WithEvents lblPart As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.btnBrowse = New System.Windows.Forms.Button
@@ -37,8 +37,8 @@ Partial Class Form1
         Me.SFD = New System.Windows.Forms.SaveFileDialog
         Me.txtSaveAs = New System.Windows.Forms.TextBox
         Me.txtBrowse = New System.Windows.Forms.TextBox
-        Me.lbl2 = New System.Windows.Forms.Label
-        Me.lbl1 = New System.Windows.Forms.Label
+        Me.lblFont = New System.Windows.Forms.Label
+        Me.lblPart = New System.Windows.Forms.Label
         Me.Label1 = New System.Windows.Forms.Label
         Me.SuspendLayout()
         '
@@ -91,21 +91,21 @@ Partial Class Form1
         Me.txtBrowse.TabIndex = 7
         Me.txtBrowse.Text = ""
         '
-        'lbl2
+        'lblFont
         '
-        Me.lbl2.AutoSize = True
-        Me.lbl2.Location = New System.Drawing.Point(176, 152)
-        Me.lbl2.Name = "lbl2"
-        Me.lbl2.Size = New System.Drawing.Size(0, 16)
-        Me.lbl2.TabIndex = 8
+        Me.lblFont.AutoSize = True
+        Me.lblFont.Location = New System.Drawing.Point(176, 152)
+        Me.lblFont.Name = "lblFont"
+        Me.lblFont.Size = New System.Drawing.Size(0, 16)
+        Me.lblFont.TabIndex = 8
         '
-        'lbl1
+        'lblPart
         '
-        Me.lbl1.AutoSize = True
-        Me.lbl1.Location = New System.Drawing.Point(88, 152)
-        Me.lbl1.Name = "lbl1"
-        Me.lbl1.Size = New System.Drawing.Size(0, 16)
-        Me.lbl1.TabIndex = 9
+        Me.lblPart.AutoSize = True
+        Me.lblPart.Location = New System.Drawing.Point(88, 152)
+        Me.lblPart.Name = "lblPart"
+        Me.lblPart.Size = New System.Drawing.Size(0, 16)
+        Me.lblPart.TabIndex = 9
         '
         'Label1
         '
@@ -121,8 +121,8 @@ Partial Class Form1
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(360, 176)
         Me.Controls.Add(Me.Label1)
-        Me.Controls.Add(Me.lbl1)
-        Me.Controls.Add(Me.lbl2)
+        Me.Controls.Add(Me.lblPart)
+        Me.Controls.Add(Me.lblFont)
         Me.Controls.Add(Me.txtBrowse)
         Me.Controls.Add(Me.txtSaveAs)
         Me.Controls.Add(Me.PBar)

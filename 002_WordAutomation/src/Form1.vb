@@ -19,7 +19,7 @@ Public Class Form1
 
         'Add any initialization after the InitializeComponent() call
         skip = False
-        ' strconvert reuses this one controller for every call. The catch in wordautomaion and
+        ' strconvert reuses this one controller for every call. The catch in wordautomation and
         ' Form1_Closed release it, so a conversion needs a new form after that.
         cc = New ConversionController
         ' FN, ChFN and Newsize are parallel arrays indexed 0 to 143. Entry i maps legacy font
@@ -209,28 +209,28 @@ Public Class Form1
     ''' and footer, shapes, inline shapes and hyperlink spacing come first. The main text is next,
     ''' and the tables of contents are rebuilt last.
     ''' </summary>
-    Public Sub wordautomaion(ByVal wdoc As Word.Document)
-        Dim ua As Integer
+    Public Sub wordautomation(ByVal wdoc As Word.Document)
+        Dim i As Integer
         If skip = False Then
             Try
                 PBar.Value = 0
-                lbl1.Text = "Comments..."
+                lblPart.Text = "Comments..."
                 CommentSearch(wdoc)
-                lbl2.Text = ""
+                lblFont.Text = ""
                 PBar.Value = 0
-                lbl1.Text = "FootNotes..."
+                lblPart.Text = "FootNotes..."
                 FootNoteSearch(wdoc)
                 HFSearch(wdoc)
                 PBar.Value = 0
-                lbl1.Text = "Shapes..."
+                lblPart.Text = "Shapes..."
                 ShapeSearch(wdoc)
-                lbl2.Text = ""
+                lblFont.Text = ""
                 PBar.Value = 0
-                lbl1.Text = "Inline Shapes..."
+                lblPart.Text = "Inline Shapes..."
                 ILshapeSearch(wdoc)
-                lbl2.Text = ""
+                lblFont.Text = ""
                 PBar.Value = 0
-                lbl1.Text = "Documents..."
+                lblPart.Text = "Documents..."
                 ' hyperlink works on the form's wdoc field, not on the parameter. Both point to
                 ' the same document only because btnConvert_Click passes the field in.
                 hyperlink()
@@ -244,16 +244,16 @@ Public Class Form1
                 ' the page breaks that moved after the font sizes changed.
                 If wdoc.TablesOfContents.Count >= 1 Then
                     With wdoc
-                        For ua = 1 To .TablesOfContents.Count
-                            .TablesOfContents(ua).Update()
-                            .TablesOfContents(ua).UpdatePageNumbers()
+                        For i = 1 To .TablesOfContents.Count
+                            .TablesOfContents(i).Update()
+                            .TablesOfContents(i).UpdatePageNumbers()
                         Next
                     End With
                 End If
 
                 wdoc.Envelope.Vertical = wdoc.Envelope.Vertical
-                lbl2.Text = ""
-                lbl1.Text = "Completed."
+                lblFont.Text = ""
+                lblPart.Text = "Completed."
 
             Catch ex As Exception
                 ' Any exception in the sequence above ends the process through End, after the COM
@@ -314,7 +314,7 @@ Public Class Form1
     ''' <summary>
     ''' The button caption doubles as the state. "Convert to Unicode" starts a run, and "Stop
     ''' Conversion Process" asks the running loops to stop. Because of DoEvents, the second click
-    ''' runs while the first handler is still inside wordautomaion.
+    ''' runs while the first handler is still inside wordautomation.
     ''' </summary>
     Private Sub btnConvert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConvert.Click
 
@@ -369,7 +369,7 @@ Public Class Form1
                     If wdoc Is Nothing Then wdoc = wapp.Documents.Open(OFName)
 
                 Else
-                    If txtBrowse.Text = CType(wapp.ActiveDocument, Word.Document).FullName Then
+                    If txtBrowse.Text = wapp.ActiveDocument.FullName Then
                         ' In a single-line If, both statements joined by ":" belong to the Then
                         ' part. OFName is copied only for a document with an empty Path, and wdoc
                         ' becomes the active document either way.
@@ -426,7 +426,7 @@ Public Class Form1
                 ' Alerts are turned off so that Word dialogs cannot block the unattended passes.
                 wapp.DisplayAlerts = Word.WdAlertLevel.wdAlertsNone
 
-                wordautomaion(wdoc)
+                wordautomation(wdoc)
 
                 If wapp.Visible = False Then wapp.Visible = True
                 wdoc.Save()
@@ -505,11 +505,11 @@ Public Class Form1
 
             PBar.Increment(1)
             Application.DoEvents()
-            lbl2.Text = "Font name: " + FN(i)
+            lblFont.Text = "Font name: " + FN(i)
 
             ' Superscript and subscript runs are converted first. Once they carry the Unicode
             ' font, FindingConvert, which matches on font name alone, no longer finds them.
-            SupperScript(wdoc, FN(i), ChFN(i), Newsize(i))
+            SuperScript(wdoc, FN(i), ChFN(i), Newsize(i))
             SubScript(wdoc, FN(i), ChFN(i), Newsize(i))
 
             FindingConvert(wdoc, FN(i), ChFN(i), Newsize(i))
@@ -533,8 +533,6 @@ Public Class Form1
         On Error Resume Next
 
         Dim f As Object
-        Dim fc As Boolean
-        Dim hasText As Boolean
 
         f = wrng.Find
         Do
@@ -559,9 +557,7 @@ Public Class Form1
                 stpoint = wrng.Start : endpoint = wrng.End
                 wdoc.Range().SetRange(stpoint, endpoint)
 
-                fc = Not (wrng.Text Is Nothing)
-
-                If fc Then
+                If wrng.Text IsNot Nothing Then
                     ' A match that is only a paragraph mark or a single space gets only the new
                     ' font and size, and no text conversion.
                     If wrng.text = Chr(13) Or wrng.text = " " Then
@@ -573,12 +569,10 @@ Public Class Form1
                         ' If the match ends with a paragraph mark, the mark is formatted on its
                         ' own and cut off the range. Replacing wrng.Text then cannot remove the
                         ' paragraph break.
-                        Dim wrr As Word.Range = wrng.Characters.Last
-                        If wrr.Text = vbCr Then
-                            hasText = Not (wdoc.Range().Text Is Nothing)
-                            If hasText Then
-                                Dim wrr2 As Word.Range = wrng.Characters.Last
-                                wrr2.Font.Name = ChangeToFont
+                        Dim lastChar As Word.Range = wrng.Characters.Last
+                        If lastChar.Text = vbCr Then
+                            If wdoc.Range().Text IsNot Nothing Then
+                                lastChar.Font.Name = ChangeToFont
                                 wrng.Characters.Last.Font.SizeBi = wrng.Font.sizeBi * ChangeToSize
                                 wrng.Characters.Last.Font.Size = wrng.Font.size * ChangeToSize
                                 wrng.SetRange(stpoint, endpoint - 1)
@@ -675,11 +669,10 @@ Public Class Form1
     ''' Superscript counterpart of FindingConvert. A match is converted only if fontsearch
     ''' recognises its font.
     ''' </summary>
-    Public Sub SupperScript(ByVal wrng As Object, ByVal strfont As String, ByVal ChangeToFont As String, ByVal ChangeToSize As Double)
+    Public Sub SuperScript(ByVal wrng As Object, ByVal strfont As String, ByVal ChangeToFont As String, ByVal ChangeToSize As Double)
         On Error Resume Next
 
         Dim f As Object
-        Dim fc As Boolean
 
         f = wrng.Find
         Do
@@ -699,21 +692,19 @@ Public Class Form1
 
             If f.Found = True Then
 
-                ' This uses its own stadd and endadd guard, separate from FindingConvert's, so the
-                ' passes do not stop one another.
-                If stadd = wrng.start And endadd = wrng.end Then Exit Do
+                ' This uses its own superStart and superEnd guard, separate from FindingConvert's,
+                ' so the passes do not stop one another.
+                If superStart = wrng.start And superEnd = wrng.end Then Exit Do
 
                 If wrng.font.name = ChangeToFont Then Exit Do
 
-                stadd = wrng.Start : endadd = wrng.End
-                wrng.SetRange(stadd, endadd)
+                superStart = wrng.Start : superEnd = wrng.End
+                wrng.SetRange(superStart, superEnd)
 
                 If fontsearch(wrng, True) = True Then
                     Application.DoEvents()
 
-                    fc = Not (wrng.Text Is Nothing)
-
-                    If fc Then
+                    If wrng.Text IsNot Nothing Then
 
                         ' The text is converted while the range still carries the legacy font,
                         ' because strconvert is given wrng.font.name. Setting the Unicode font
@@ -732,28 +723,27 @@ Public Class Form1
         Loop While f.Found = True
 
         f = Nothing
-        stadd = 0
-        endadd = 0
+        superStart = 0
+        superEnd = 0
 
     End Sub
 
     ''' <summary>
-    ''' These are the last-match guards for SubScript (stswh, endswh) and SupperScript (stadd,
-    ''' endadd). Each is reset to 0 when its routine exits.
+    ''' These are the last-match guards for SubScript (subStart, subEnd) and SuperScript
+    ''' (superStart, superEnd). Each is reset to 0 when its routine exits.
     ''' </summary>
-    Dim stswh As Long
-    Dim endswh As Long
-    Dim stadd As Long
-    Dim endadd As Long
+    Dim subStart As Long
+    Dim subEnd As Long
+    Dim superStart As Long
+    Dim superEnd As Long
 
     ''' <summary>
-    ''' Subscript counterpart of SupperScript. The steps are the same in the same order.
+    ''' Subscript counterpart of SuperScript. The steps are the same in the same order.
     ''' </summary>
     Public Sub SubScript(ByVal wrng As Object, ByVal strfont As String, ByVal ChangeToFont As String, ByVal ChangeToSize As Double)
         On Error Resume Next
 
         Dim f As Object
-        Dim fc As Boolean
 
         f = wrng.Find
         Do
@@ -772,21 +762,19 @@ Public Class Form1
             f.format = False
 
             If f.Found = True Then
-                If stswh = wrng.start And endswh = wrng.end Then Exit Do
+                If subStart = wrng.start And subEnd = wrng.end Then Exit Do
 
                 If wrng.font.name = ChangeToFont Then Exit Do
 
-                stswh = wrng.Start : endswh = wrng.End
-                wrng.SetRange(stswh, endswh)
+                subStart = wrng.Start : subEnd = wrng.End
+                wrng.SetRange(subStart, subEnd)
 
                 If fontsearch(wrng, True) = True Then
                     Application.DoEvents()
 
-                    fc = Not (wrng.Text Is Nothing)
+                    If wrng.Text IsNot Nothing Then
 
-                    If fc Then
-
-                        ' As in SupperScript, the text is converted before the font is renamed.
+                        ' As in SuperScript, the text is converted before the font is renamed.
                         wrng.Text = strconvert(wrng.Text, wrng.font.name)
                         wrng.Font.Name = ChangeToFont
                         wrng.Font.size = (wrng.Font.size) * ChangeToSize
@@ -797,30 +785,30 @@ Public Class Form1
         Loop While f.Found = True
 
         f = Nothing
-        stswh = 0
-        endswh = 0
+        subStart = 0
+        subEnd = 0
     End Sub
 
     ''' <summary>
     ''' Hands each floating shape to ShapeConvert. The counter only feeds the status label.
     ''' </summary>
-    Public Sub ShapeSearch(ByVal wshape As Word.Document)
+    Public Sub ShapeSearch(ByVal wdoc As Word.Document)
         On Error Resume Next
 
-        Dim i As Object
+        Dim shape As Object
         Dim count As Integer
 
-        If wshape.Shapes.Count >= 1 Then
+        If wdoc.Shapes.Count >= 1 Then
             Application.DoEvents()
 
-            For Each i In wshape.Shapes
+            For Each shape In wdoc.Shapes
                 Application.DoEvents()
 
                 If skip = True Then Exit For
 
                 count = count + 1
-                lbl1.Text = "Shape " & count & "..."
-                ShapeConvert(i)
+                lblPart.Text = "Shape " & count & "..."
+                ShapeConvert(shape)
             Next
 
         End If
@@ -899,9 +887,9 @@ Public Class Form1
                 ' is nothing to convert.
                 If hdr.Range.Text.Length > 1 Then
                     PBar.Value = 0
-                    lbl1.Text = "Header..."
+                    lblPart.Text = "Header..."
                     ConvertDoc(hdr.Range)
-                    lbl2.Text = ""
+                    lblFont.Text = ""
                 End If
             End If
 
@@ -909,10 +897,10 @@ Public Class Form1
             If fot.Exists = True Then
                 If fot.Range.Text.length > 1 Then
                     PBar.Value = 0
-                    lbl1.Text = "Footer..."
+                    lblPart.Text = "Footer..."
                     ConvertDoc(fot.Range)
-                    lbl2.Text = ""
-                    lbl1.Text = ""
+                    lblFont.Text = ""
+                    lblPart.Text = ""
                 End If
             End If
         End If
@@ -920,14 +908,14 @@ Public Class Form1
     ''' <summary>
     ''' Returns True when the font name is one of the legacy fonts, and sets Unicodefont and
     ''' UnicodeSize to match. An unknown name, or the empty name of a mixed-font range, returns
-    ''' False and leaves both fields as they were. WordCase True reads a Range's Font.Name, and
+    ''' False and leaves both fields as they were. isRange True reads a Range's Font.Name, and
     ''' False reads a TextEffect's FontName.
     ''' </summary>
-    Public Function fontsearch(ByVal wdocs As Object, ByVal WordCase As Boolean) As Boolean
+    Public Function fontsearch(ByVal run As Object, ByVal isRange As Boolean) As Boolean
         On Error Resume Next
         Application.DoEvents()
         Dim strfont As String
-        If WordCase = True Then strfont = wdocs.Font.Name Else strfont = wdocs.fontname
+        If isRange = True Then strfont = run.Font.Name Else strfont = run.fontname
 
         ' The string comparison is exact and case-sensitive under the default Option Compare
         ' Binary, so the names must match the constructor table character for character.
