@@ -29,10 +29,10 @@ Public Class Automation
 
         OFD.ShowDialog()
         If OFD.FileName.Trim <> "" Then
-            txtBrowse.Text = OFD.FileName.ToString
+            txtBrowse.Text = OFD.FileName
             ' The suffix goes in before the last dot; for example "C:\a\deck.ppt" becomes
             ' "C:\a\deck(Unicode).ppt".
-            txtSaveAs.Text = txtBrowse.Text.ToString.Insert(txtBrowse.Text.ToString.LastIndexOf("."), "(Unicode)")
+            txtSaveAs.Text = txtBrowse.Text.Insert(txtBrowse.Text.LastIndexOf("."), "(Unicode)")
             btnConvert.Select()
             ' These flags let the conversion branch run even when PowerPoint was not running at
             ' load time, because a failed attach below leaves them unchanged.
@@ -50,7 +50,7 @@ Public Class Automation
     Private Sub btnSaveAs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveAs.Click
         SFD.ShowDialog()
         If SFD.FileName.Trim <> "" Then
-            txtSaveAs.Text = SFD.FileName.ToString
+            txtSaveAs.Text = SFD.FileName
             btnConvert.Select()
         End If
 
@@ -87,7 +87,7 @@ Public Class Automation
                     Exit Sub
                 Else
                     txtBrowse.Text = myApp.ActivePresentation.FullName
-                    txtSaveAs.Text = txtBrowse.Text.ToString.Insert(txtBrowse.Text.ToString.LastIndexOf("."), "(Unicode)")
+                    txtSaveAs.Text = txtBrowse.Text.Insert(txtBrowse.Text.LastIndexOf("."), "(Unicode)")
 
                     myPresent = myApp.ActivePresentation
                     hasActivePresentation = True
@@ -149,13 +149,13 @@ Public Class Automation
 
                     ElseIf hasActivePresentation = True Then
 
-                        If ExistsPresentation(txtBrowse.Text.ToString) = True Then
+                        If ExistsPresentation(txtBrowse.Text) = True Then
                             Try
 
-                                myPresent = myApp.Presentations.Item(GetIndexOf(txtBrowse.Text.ToString))
+                                myPresent = myApp.Presentations.Item(GetIndexOf(txtBrowse.Text))
 
-                                If File.Exists(txtSaveAs.Text.ToString) Then
-                                    If MsgBox("The file [" & txtSaveAs.Text.ToString & "] already exists," & vbCrLf & "Do you want to over wirte this file?", MsgBoxStyle.YesNo, "Power Point Khmer Standardization") = MsgBoxResult.No Then
+                                If File.Exists(txtSaveAs.Text) Then
+                                    If MsgBox("The file [" & txtSaveAs.Text & "] already exists," & vbCrLf & "Do you want to over wirte this file?", MsgBoxStyle.YesNo, "Power Point Khmer Standardization") = MsgBoxResult.No Then
                                         btnConvert.Text = "Convert to Unicode"
 
                                         btnBrowse.Enabled = True
@@ -168,14 +168,14 @@ Public Class Automation
 
                                 ' A presentation already open at the target path is closed first
                                 ' so that SaveAs can write over it, unless it is the source itself.
-                                If ExistsPresentation(txtSaveAs.Text.ToString) And txtSaveAs.Text <> txtBrowse.Text Then
-                                    myApp.Presentations.Item(GetIndexOf(txtSaveAs.Text.ToString)).Close()
+                                If ExistsPresentation(txtSaveAs.Text) And txtSaveAs.Text <> txtBrowse.Text Then
+                                    myApp.Presentations.Item(GetIndexOf(txtSaveAs.Text)).Close()
                                 End If
 
                                 ' SaveAs comes before Convert so that myPresent then refers to the
                                 ' new copy; the conversion and the later Save write only to that
                                 ' copy, leaving the source file unchanged.
-                                myPresent.SaveAs(txtSaveAs.Text.ToString, PowerPoint.PpSaveAsFileType.ppSaveAsPresentation, MsoTriState.msoTriStateMixed)
+                                myPresent.SaveAs(txtSaveAs.Text, PowerPoint.PpSaveAsFileType.ppSaveAsPresentation, MsoTriState.msoTriStateMixed)
                                 ' 10 of 1000 shows 1% once the copy exists.
                                 PBar.Value = 10
                                 Convert(Me)
@@ -190,10 +190,10 @@ Public Class Automation
                         Else
                             Try
                                 myApp.Visible = MsoTriState.msoCTrue
-                                myPresent = myApp.Presentations.Open(txtBrowse.Text.ToString)
+                                myPresent = myApp.Presentations.Open(txtBrowse.Text)
 
-                                If File.Exists(txtSaveAs.Text.ToString) Then
-                                    If MsgBox("The file [" & txtSaveAs.Text.ToString & "] already exists," & vbCrLf & "Do you want to over wirte this file?", MsgBoxStyle.YesNo, "Power Point Khmer Standardization") = MsgBoxResult.No Then
+                                If File.Exists(txtSaveAs.Text) Then
+                                    If MsgBox("The file [" & txtSaveAs.Text & "] already exists," & vbCrLf & "Do you want to over wirte this file?", MsgBoxStyle.YesNo, "Power Point Khmer Standardization") = MsgBoxResult.No Then
                                         btnConvert.Text = "Convert to Unicode"
 
                                         btnBrowse.Enabled = True
@@ -204,11 +204,11 @@ Public Class Automation
                                     End If
                                 End If
 
-                                If ExistsPresentation(txtSaveAs.Text.ToString) And txtSaveAs.Text <> txtBrowse.Text Then
-                                    myApp.Presentations.Item(GetIndexOf(txtSaveAs.Text.ToString)).Close()
+                                If ExistsPresentation(txtSaveAs.Text) And txtSaveAs.Text <> txtBrowse.Text Then
+                                    myApp.Presentations.Item(GetIndexOf(txtSaveAs.Text)).Close()
                                 End If
 
-                                myPresent.SaveAs(txtSaveAs.Text.ToString, PowerPoint.PpSaveAsFileType.ppSaveAsPresentation, MsoTriState.msoTriStateMixed)
+                                myPresent.SaveAs(txtSaveAs.Text, PowerPoint.PpSaveAsFileType.ppSaveAsPresentation, MsoTriState.msoTriStateMixed)
                                 PBar.Value = 10
                                 Convert(Me)
 
@@ -239,10 +239,8 @@ Public Class Automation
             Case "Stop Conversion Process"
                 ' myPresent is the copy by now, so stopping keeps what has been converted so far
                 ' and makes that copy the new source for a restart.
-                Dim finalSaveAs As String
                 Dim myException As Exception
                 Try
-                    finalSaveAs = txtSaveAs.Text.ToString
                     btnConvert.Text = "Convert to Unicode"
 
                     btnBrowse.Enabled = True
@@ -270,7 +268,7 @@ Public Class Automation
         ' PBar runs to a Maximum of 1000, so a lower value with the Stop caption still showing
         ' means the form is closing in the middle of a conversion; the partly converted copy is
         ' saved and closed.
-        If PBar.Value < 1000 And btnConvert.Text.ToString = "Stop Conversion Process" Then
+        If PBar.Value < 1000 And btnConvert.Text = "Stop Conversion Process" Then
             Try
                 myPresent.Save()
                 myPresent.Close()

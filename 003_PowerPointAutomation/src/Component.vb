@@ -21,7 +21,7 @@ Module Component
     Public Function GetIndexOf(ByVal pPreName As String) As Integer
         Dim vLoop As Integer
         For vLoop = 1 To myApp.Presentations.Count
-            If myApp.Presentations(vLoop).FullName.ToString = pPreName Then
+            If myApp.Presentations(vLoop).FullName = pPreName Then
                 Return vLoop
             End If
         Next
@@ -32,7 +32,7 @@ Module Component
 
         Dim vLoop As Integer
         For vLoop = 1 To myApp.Presentations.Count
-            If myApp.Presentations(vLoop).FullName.ToString = pPreName Then
+            If myApp.Presentations(vLoop).FullName = pPreName Then
                 Return True
             End If
         Next
@@ -44,7 +44,7 @@ Module Component
         If terminator = True Then
             Exit Sub
         End If
-        Dim vTotalPercent As Double = 0
+        Dim vTotalPercent As Double
         Dim vProgress As Double = 0
         Dim vSlideIndex As Integer
         Dim vloop As Integer
@@ -53,8 +53,7 @@ Module Component
         ' The progress bar is driven on a 0 to 1000 scale, split evenly across slides. With 4
         ' slides each slide adds 250. With no slides the division gives Infinity rather than an
         ' error, the loop never runs, and the bar is set straight to 1000.
-        vTotalPercent = vTotalPercent + myPresent.Slides.Count
-        vTotalPercent = 1000 / vTotalPercent
+        vTotalPercent = 1000 / myPresent.Slides.Count
         Try
             ' Each pass converts one slide's shapes, then the slide master's shapes, then that
             ' slide's notes page. Cancellation is checked after every shape.
@@ -65,7 +64,7 @@ Module Component
                     ' Groups are handed over as their member collection, because a group shape has
                     ' no text of its own.
                     If vShape.Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
-                        ConvertRecus(vShape.GroupItems)
+                        ConvertRecursive(vShape.GroupItems)
                     Else
                         ConvertInShape(vShape)
                     End If
@@ -124,7 +123,7 @@ Module Component
                 vProgress = vProgress + vTotalPercent
                 ' CInt rounds to the nearest whole value. With 3 slides the bar reads 333, 667 and
                 ' then 1000.
-                pForm.PBar.Value = CInt(vProgress / 1)
+                pForm.PBar.Value = CInt(vProgress)
                 Application.DoEvents()
                 If terminator = True Then
                     Exit Sub
@@ -166,13 +165,13 @@ Module Component
         ' constances
         Dim vfontname As String = pTextRange.Characters(pIndexFrom, 1).Font.Name
         Dim vfontcolorRGB As Integer = pTextRange.Characters(pIndexFrom, 1).Font.Color.RGB
-        Dim vfonttemp(5) As Microsoft.Office.Core.MsoTriState
+        Dim vfontstyle(5) As Microsoft.Office.Core.MsoTriState
         Dim vGenerateFont As String
-        vfonttemp(0) = pTextRange.Characters(pIndexFrom, 1).Font.Bold
-        vfonttemp(1) = pTextRange.Characters(pIndexFrom, 1).Font.Italic
-        vfonttemp(2) = pTextRange.Characters(pIndexFrom, 1).Font.Underline
-        vfonttemp(3) = pTextRange.Characters(pIndexFrom, 1).Font.Superscript
-        vfonttemp(4) = pTextRange.Characters(pIndexFrom, 1).Font.Subscript
+        vfontstyle(0) = pTextRange.Characters(pIndexFrom, 1).Font.Bold
+        vfontstyle(1) = pTextRange.Characters(pIndexFrom, 1).Font.Italic
+        vfontstyle(2) = pTextRange.Characters(pIndexFrom, 1).Font.Underline
+        vfontstyle(3) = pTextRange.Characters(pIndexFrom, 1).Font.Superscript
+        vfontstyle(4) = pTextRange.Characters(pIndexFrom, 1).Font.Subscript
 
         ' variables
         Dim vIndexTo As Integer
@@ -198,11 +197,11 @@ Module Component
                         ElseIf Left(vTextRange.Font.Name, 5) <> "Limon" Then
                             Return vIndexTo - pIndexFrom
                         ElseIf vTextRange.Font.Color.RGB <> vfontcolorRGB Or _
-                            vTextRange.Font.Bold <> vfonttemp(0) Or _
-                            vTextRange.Font.Italic <> vfonttemp(1) Or _
-                            vTextRange.Font.Underline <> vfonttemp(2) Or _
-                            vTextRange.Font.Superscript <> vfonttemp(3) Or _
-                            vTextRange.Font.Subscript <> vfonttemp(4) Then
+                            vTextRange.Font.Bold <> vfontstyle(0) Or _
+                            vTextRange.Font.Italic <> vfontstyle(1) Or _
+                            vTextRange.Font.Underline <> vfontstyle(2) Or _
+                            vTextRange.Font.Superscript <> vfontstyle(3) Or _
+                            vTextRange.Font.Subscript <> vfontstyle(4) Then
                             Return vIndexTo - pIndexFrom
                         End If
                         vIndexTo = vIndexTo + 1
@@ -223,11 +222,11 @@ Module Component
                         ElseIf Left(vTextRange.Font.Name, 3) <> "ABC" Then
                             Return vIndexTo - pIndexFrom
                         ElseIf vTextRange.Font.Color.RGB <> vfontcolorRGB Or _
-                            vTextRange.Font.Bold <> vfonttemp(0) Or _
-                            vTextRange.Font.Italic <> vfonttemp(1) Or _
-                            vTextRange.Font.Underline <> vfonttemp(2) Or _
-                            vTextRange.Font.Superscript <> vfonttemp(3) Or _
-                            vTextRange.Font.Subscript <> vfonttemp(4) Then
+                            vTextRange.Font.Bold <> vfontstyle(0) Or _
+                            vTextRange.Font.Italic <> vfontstyle(1) Or _
+                            vTextRange.Font.Underline <> vfontstyle(2) Or _
+                            vTextRange.Font.Superscript <> vfontstyle(3) Or _
+                            vTextRange.Font.Subscript <> vfontstyle(4) Then
                             Return vIndexTo - pIndexFrom
                         End If
                         vIndexTo = vIndexTo + 1
@@ -248,11 +247,11 @@ Module Component
                         ElseIf Left(vTextRange.Font.Name, 5) <> "Khek " Then
                             Return vIndexTo - pIndexFrom
                         ElseIf vTextRange.Font.Color.RGB <> vfontcolorRGB Or _
-                            vTextRange.Font.Bold <> vfonttemp(0) Or _
-                            vTextRange.Font.Italic <> vfonttemp(1) Or _
-                            vTextRange.Font.Underline <> vfonttemp(2) Or _
-                            vTextRange.Font.Superscript <> vfonttemp(3) Or _
-                            vTextRange.Font.Subscript <> vfonttemp(4) Then
+                            vTextRange.Font.Bold <> vfontstyle(0) Or _
+                            vTextRange.Font.Italic <> vfontstyle(1) Or _
+                            vTextRange.Font.Underline <> vfontstyle(2) Or _
+                            vTextRange.Font.Superscript <> vfontstyle(3) Or _
+                            vTextRange.Font.Subscript <> vfontstyle(4) Then
                             Return vIndexTo - pIndexFrom
                         End If
                         vIndexTo = vIndexTo + 1
@@ -281,8 +280,8 @@ Module Component
         End If
 
         ' Names shorter than four characters throw here.
-        Dim temm As String = pfontname.Substring(0, 4)
-        If temm = "Limo" Then
+        Dim prefix As String = pfontname.Substring(0, 4)
+        If prefix = "Limo" Then
 
             ' The seventh character picks the face. In "Limon F1" it is "F", which maps to Khmer
             ' Mool, and in "Limon S1" it is "S", which maps to Khmer Kep.
@@ -293,7 +292,7 @@ Module Component
 
                 Return "Khmer Kep"
             End If
-        ElseIf temm = "ABC-" Then
+        ElseIf prefix = "ABC-" Then
 
             ' In "ABC-TEXT…" the four characters after the hyphen read "TEXT", which maps to Khmer
             ' Kep.
@@ -304,7 +303,7 @@ Module Component
 
                 Return "Khmer Kep"
             End If
-        ElseIf temm = "Khek" Then
+        ElseIf prefix = "Khek" Then
             Select Case pfontname
                 Case "Khek Huysavy", "Khek Mool", "Khek Wat Sangker"
                     Return "Khmer Mool"
@@ -313,9 +312,9 @@ Module Component
                     Return "Khmer Kep"
 
             End Select
-        ElseIf temm = "ABCT" Then
+        ElseIf prefix = "ABCT" Then
             Return "Khmer Kep"
-        ElseIf temm = "ABCH" Or temm = "ABCF" Then
+        ElseIf prefix = "ABCH" Or prefix = "ABCF" Then
             Return "Khmer Mool"
         Else
             Return (pfontname)
@@ -326,7 +325,7 @@ Module Component
     ''' <summary>
     ''' Sends each member of a group that is not itself a group to ConvertInShape.
     ''' </summary>
-    Public Sub ConvertRecus(ByRef pGroupItem As Microsoft.Office.Interop.PowerPoint.GroupShapes)
+    Public Sub ConvertRecursive(ByRef pGroupItem As Microsoft.Office.Interop.PowerPoint.GroupShapes)
 
         Dim vIndex As Integer
         If terminator = True Then
@@ -334,7 +333,7 @@ Module Component
         End If
         For vIndex = 1 To pGroupItem.Count
             If pGroupItem(vIndex).Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
-                ConvertRecus(pGroupItem(vIndex).GroupItems)
+                ConvertRecursive(pGroupItem(vIndex).GroupItems)
             Else
                 ConvertInShape(pGroupItem(vIndex))
             End If
@@ -351,17 +350,17 @@ Module Component
 
         Dim oldsize As Single
         Dim newsize As Single
-        Dim temm As String
+        Dim prefix As String
         If terminator = True Then
             Exit Function
         End If
-        temm = Left(ptextrange.Characters(1, 1).Font.Name, 4)
+        prefix = Left(ptextrange.Characters(1, 1).Font.Name, 4)
 
         oldsize = ptextrange.Characters(1, 1).Font.Size
-        If temm = "Limo" Then
+        If prefix = "Limo" Then
             newsize = oldsize * 0.5
 
-        ElseIf temm = "ABC-" Or temm = "ABCH" Or temm = "ABCF" Or temm = "ABCT" Then
+        ElseIf prefix = "ABC-" Or prefix = "ABCH" Or prefix = "ABCF" Or prefix = "ABCT" Then
             newsize = oldsize * 0.6
         Else
             newsize = oldsize
@@ -384,7 +383,7 @@ Module Component
         ' define for Diagram
         Dim vDiagram_Index As Integer
 
-        Dim vTextrangeTem As Microsoft.Office.Interop.PowerPoint.TextRange
+        Dim vFirstCharacter As Microsoft.Office.Interop.PowerPoint.TextRange
         Dim vLength As Integer
 
 
@@ -412,21 +411,21 @@ Module Component
                 vCharacter_Index = 1
                 vCharacter_Length = pshape.TextFrame.TextRange.Length
                 While vCharacter_Index <= vCharacter_Length
-                    vTextrangeTem = pshape.TextFrame.TextRange.Characters(vCharacter_Index, 1)
-                    If ifKhmerfont(vTextrangeTem.Font.Name) Then
+                    vFirstCharacter = pshape.TextFrame.TextRange.Characters(vCharacter_Index, 1)
+                    If ifKhmerfont(vFirstCharacter.Font.Name) Then
                         ' if findout Khmer font then perform covert
                         vContainKhmer = True
-                        ' vTextrangeTem still points at the run's first character. Its legacy name
+                        ' vFirstCharacter still points at the run's first character. Its legacy name
                         ' is read below for both the size and the target font.
                         vLength = SLength(pshape.TextFrame.TextRange, vCharacter_Index)
                         vTextRange = pshape.TextFrame.TextRange.Characters(vCharacter_Index, vLength)
                         ' One shared FormatString is refilled before every toUnicode call.
                         strFSNonUnicode.sentence = vTextRange.Text
-                        strFSNonUnicode.fontName = vTextrangeTem.Font.Name
+                        strFSNonUnicode.fontName = vFirstCharacter.Font.Name
                         strFSUnicode = ConvertToUnicode.toUnicode(strFSNonUnicode)
                         ' Size is set before the font name is replaced, because generatesize reads
                         ' the legacy name of the first character to pick its factor.
-                        vTextRange.Font.Size = generatesize(vTextrangeTem)
+                        vTextRange.Font.Size = generatesize(vFirstCharacter)
                         vTextRange.Font.Name = generateFontName(strFSNonUnicode.fontName)
                         vTextRange.Text = strFSUnicode.sentence
                         ' This leaves the index on the last character of the new text. That
@@ -458,15 +457,15 @@ Module Component
                         vCharacter_Length = pshape.Table.Cell(vTable_Row, vTable_Column).Shape.TextFrame.TextRange.Length
 
                         While vCharacter_Index <= vCharacter_Length
-                            vTextrangeTem = pshape.Table.Cell(vTable_Row, vTable_Column).Shape.TextFrame.TextRange.Characters(vCharacter_Index, 1)
-                            If ifKhmerfont(vTextrangeTem.Font.Name) Then
+                            vFirstCharacter = pshape.Table.Cell(vTable_Row, vTable_Column).Shape.TextFrame.TextRange.Characters(vCharacter_Index, 1)
+                            If ifKhmerfont(vFirstCharacter.Font.Name) Then
                                 vContainKhmer = True
                                 vLength = SLength(pshape.Table.Cell(vTable_Row, vTable_Column).Shape.TextFrame.TextRange, vCharacter_Index)
                                 vTextRange = pshape.Table.Cell(vTable_Row, vTable_Column).Shape.TextFrame.TextRange.Characters(vCharacter_Index, vLength)
                                 strFSNonUnicode.sentence = vTextRange.Text
-                                strFSNonUnicode.fontName = vTextrangeTem.Font.Name
+                                strFSNonUnicode.fontName = vFirstCharacter.Font.Name
                                 strFSUnicode = ConvertToUnicode.toUnicode(strFSNonUnicode)
-                                vTextRange.Font.Size = generatesize(vTextrangeTem)
+                                vTextRange.Font.Size = generatesize(vFirstCharacter)
                                 vTextRange.Font.Name = generateFontName(strFSNonUnicode.fontName)
                                 vTextRange.Text = strFSUnicode.sentence
                                 vCharacter_Index = vCharacter_Index + strFSUnicode.sentence.Length - 2
@@ -498,15 +497,15 @@ Module Component
                         vCharacter_Length = pshape.Diagram.Nodes(vDiagram_Index).TextShape.TextFrame.TextRange.Length
 
                         While vCharacter_Index <= vCharacter_Length
-                            vTextrangeTem = pshape.Diagram.Nodes(vDiagram_Index).TextShape.TextFrame.TextRange.Characters(vCharacter_Index, 1)
-                            If ifKhmerfont(vTextrangeTem.Font.Name) Then
+                            vFirstCharacter = pshape.Diagram.Nodes(vDiagram_Index).TextShape.TextFrame.TextRange.Characters(vCharacter_Index, 1)
+                            If ifKhmerfont(vFirstCharacter.Font.Name) Then
                                 vContainKhmer = True
                                 vLength = SLength(pshape.Diagram.Nodes(vDiagram_Index).TextShape.TextFrame.TextRange, vCharacter_Index)
                                 vTextRange = pshape.Diagram.Nodes(vDiagram_Index).TextShape.TextFrame.TextRange.Characters(vCharacter_Index, vLength)
                                 strFSNonUnicode.sentence = vTextRange.Text
-                                strFSNonUnicode.fontName = vTextrangeTem.Font.Name
+                                strFSNonUnicode.fontName = vFirstCharacter.Font.Name
                                 strFSUnicode = ConvertToUnicode.toUnicode(strFSNonUnicode)
-                                vTextRange.Font.Size = generatesize(vTextrangeTem)
+                                vTextRange.Font.Size = generatesize(vFirstCharacter)
                                 vTextRange.Font.Name = generateFontName(strFSNonUnicode.fontName)
                                 vTextRange.Text = strFSUnicode.sentence
                                 vCharacter_Index = vCharacter_Index + strFSUnicode.sentence.Length - 2
@@ -530,15 +529,15 @@ Module Component
                         vCharacter_Length = pshape.Diagram.Nodes(vDiagram_Index).Shape.TextFrame.TextRange.Length
 
                         While vCharacter_Index <= vCharacter_Length
-                            vTextrangeTem = pshape.Diagram.Nodes(vDiagram_Index).Shape.TextFrame.TextRange.Characters(vCharacter_Index, 1)
-                            If ifKhmerfont(vTextrangeTem.Font.Name) Then
+                            vFirstCharacter = pshape.Diagram.Nodes(vDiagram_Index).Shape.TextFrame.TextRange.Characters(vCharacter_Index, 1)
+                            If ifKhmerfont(vFirstCharacter.Font.Name) Then
                                 vContainKhmer = True
                                 vLength = SLength(pshape.Diagram.Nodes(vDiagram_Index).Shape.TextFrame.TextRange, vCharacter_Index)
                                 vTextRange = pshape.Diagram.Nodes(vDiagram_Index).Shape.TextFrame.TextRange.Characters(vCharacter_Index, vLength)
                                 strFSNonUnicode.sentence = vTextRange.Text
-                                strFSNonUnicode.fontName = vTextrangeTem.Font.Name
+                                strFSNonUnicode.fontName = vFirstCharacter.Font.Name
                                 strFSUnicode = ConvertToUnicode.toUnicode(strFSNonUnicode)
-                                vTextRange.Font.Size = generatesize(vTextrangeTem)
+                                vTextRange.Font.Size = generatesize(vFirstCharacter)
                                 vTextRange.Font.Name = generateFontName(strFSNonUnicode.fontName)
                                 vTextRange.Text = strFSUnicode.sentence
                                 vCharacter_Index = vCharacter_Index + strFSUnicode.sentence.Length - 2
@@ -580,18 +579,18 @@ Module Component
         End If
 
         Dim found As Boolean = False
-        Dim shortbuff As String
+        Dim longPrefix As String
 
         ' Names shorter than four characters throw here, outside the Try.
-        Dim buff As String = strfontname.Substring(0, 4)
-        If buff = "Limo" OrElse buff = "ABC-" OrElse buff = "Khek" Then
+        Dim prefix As String = strfontname.Substring(0, 4)
+        If prefix = "Limo" OrElse prefix = "ABC-" OrElse prefix = "Khek" Then
             found = True
         End If
         Try
             ' Names shorter than seven characters throw here and return False, even when the
             ' four-character test above already matched.
-            shortbuff = strfontname.Substring(0, 7)
-            If shortbuff = "ABCTEXT" OrElse shortbuff = "ABCHEAD" OrElse shortbuff = "ABCFANC" Then
+            longPrefix = strfontname.Substring(0, 7)
+            If longPrefix = "ABCTEXT" OrElse longPrefix = "ABCHEAD" OrElse longPrefix = "ABCFANC" Then
                 found = True
             End If
 
