@@ -17,8 +17,8 @@ Public Class ConsonantTriisap
     Public Overrides Function getZeroNonJoiner(ByVal vowelBuffer() As KhmerScript, ByVal shifter As KhmerScript) As String
         If shifter IsNot Nothing Then
             If shifter.khmerUnicode = ConsonantShifterSet.TRIISAP Then
-                If vowelBuffer(ConversionVowelBufferInfo.NOTH_VOWEL) IsNot Nothing Then
-                    If vowelBuffer(ConversionVowelBufferInfo.NOTH_VOWEL).khmerUnicode = VariousSignSet.NIKAHIT Then
+                If vowelBuffer(ConversionVowelBufferInfo.NORTH_VOWEL) IsNot Nothing Then
+                    If vowelBuffer(ConversionVowelBufferInfo.NORTH_VOWEL).khmerUnicode = VariousSignSet.NIKAHIT Then
                         If vowelBuffer(ConversionVowelBufferInfo.EAST_VOWEL) IsNot Nothing Then
                             If vowelBuffer(ConversionVowelBufferInfo.EAST_VOWEL).khmerUnicode <> DependentVowelSignSet.SRAK_AA Then
                                 Return ""

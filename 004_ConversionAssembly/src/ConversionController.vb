@@ -47,7 +47,6 @@ Public Class ConversionController
         Dim fontName As String = inputString.fontName
         fontName = fontName.Substring(0,3)
         Dim khScrArray As Collection
-        Dim output As FormatString
 
         Select Case fontName
             Case "Lim"
@@ -67,8 +66,7 @@ Public Class ConversionController
                     Return inputString
         End Select
 
-        output = reformKhmerSentence(khScrArray)
-        Return output
+        Return reformKhmerSentence(khScrArray)
     End Function
 
     ''' <summary>
@@ -152,7 +150,7 @@ Public Class ConversionController
     ''' Only these two group types produce a consonant; any other type returns Nothing. Callers that
     ''' use the result directly depend on identifyConsonantGroup returning 0 or one of these two.
     ''' </summary>
-    Private Function creatConsonant (code As Integer, type As Byte)As Consonant
+    Private Function createConsonant (code As Integer, type As Byte)As Consonant
         If type <> 0 Then
             Select Case type
                 Case KhmerScriptSet.CONSONANT_TRIISAP
@@ -175,7 +173,7 @@ Public Class ConversionController
         If coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT2) isNot Nothing Then
             conType = ConsonantSet.identifyConsonantGroup ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT2).khmerUnicode)
             If conType <> 0 Then
-                newCon = creatConsonant ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT2).khmerUnicode , conType)
+                newCon = createConsonant ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT2).khmerUnicode , conType)
                 Return newCon.getZeroNonJoiner (vowelBuffer, coreBuffer(ConversionCoreBufferInfo.CONSONANT_SHIFTER))
             Else
                 Return ""
@@ -183,7 +181,7 @@ Public Class ConversionController
         ElseIf coreBuffer (ConversionCoreBufferInfo.SUB_SCRIPT1) isNot Nothing Then
             conType = ConsonantSet.identifyConsonantGroup ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT1).khmerUnicode)
             If conType <> 0 Then
-                newCon = creatConsonant ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT1).khmerUnicode , conType)
+                newCon = createConsonant ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT1).khmerUnicode , conType)
                 Return newCon.getZeroNonJoiner (vowelBuffer, coreBuffer(ConversionCoreBufferInfo.CONSONANT_SHIFTER))
             Else
                 Return ""
@@ -191,7 +189,7 @@ Public Class ConversionController
         ElseIf coreBuffer(ConversionCoreBufferInfo.CONSONANT) isNot Nothing Then
             conType = ConsonantSet.identifyConsonantGroup ( coreBuffer(ConversionCoreBufferInfo.CONSONANT).khmerUnicode)
             If conType <> 0 Then
-                newCon = creatConsonant ( coreBuffer(ConversionCoreBufferInfo.CONSONANT).khmerUnicode , conType)
+                newCon = createConsonant ( coreBuffer(ConversionCoreBufferInfo.CONSONANT).khmerUnicode , conType)
                 Return newCon.getZeroNonJoiner (vowelBuffer, coreBuffer(ConversionCoreBufferInfo.CONSONANT_SHIFTER))
             Else
                 Return ""
@@ -216,21 +214,21 @@ Public Class ConversionController
         If coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT2) isNot Nothing Then
             conType = ConsonantSet.identifyConsonantGroup ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT2).khmerUnicode)
             If conType <> 0 Then
-                newCon = creatConsonant ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT2).khmerUnicode , conType)
+                newCon = createConsonant ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT2).khmerUnicode , conType)
             Else
                 newCon = Nothing
             End If
         ElseIf coreBuffer (ConversionCoreBufferInfo.SUB_SCRIPT1) isNot Nothing Then
             conType = ConsonantSet.identifyConsonantGroup ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT1).khmerUnicode)
             If conType <> 0 Then
-                newCon = creatConsonant ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT1).khmerUnicode , conType)
+                newCon = createConsonant ( coreBuffer(ConversionCoreBufferInfo.SUB_SCRIPT1).khmerUnicode , conType)
             Else
                 newCon = Nothing
             End If
         ElseIf coreBuffer(ConversionCoreBufferInfo.CONSONANT) isNot Nothing Then
             conType = ConsonantSet.identifyConsonantGroup ( coreBuffer(ConversionCoreBufferInfo.CONSONANT).khmerUnicode)
             If conType <> 0 Then
-                newCon = creatConsonant ( coreBuffer(ConversionCoreBufferInfo.CONSONANT).khmerUnicode , conType)
+                newCon = createConsonant ( coreBuffer(ConversionCoreBufferInfo.CONSONANT).khmerUnicode , conType)
             Else
                 newCon = Nothing
             End If
@@ -252,7 +250,6 @@ Public Class ConversionController
         ' remove the south vowel it replaces.
         Dim outputVowel As String = ""
         Dim consonantShifter As String = ""
-        Dim index As Integer = 0
         Dim finalOutput As String = ""
 
         consonantShifter = catchImplicitConsonantShifter( coreBuffer, vowelBuffer)
@@ -299,8 +296,8 @@ Public Class ConversionController
         If vowelBuffer(ConversionVowelBufferInfo.SOUTH_VOWEL) IsNot Nothing Then
             outputVowel &= ChrW ( vowelBuffer( ConversionVowelBufferInfo.SOUTH_VOWEL).khmerUnicode)
         End If
-        If vowelBuffer(ConversionVowelBufferInfo.NOTH_VOWEL) IsNot Nothing Then
-            outputVowel &= ChrW ( vowelBuffer( ConversionVowelBufferInfo.NOTH_VOWEL).khmerUnicode)
+        If vowelBuffer(ConversionVowelBufferInfo.NORTH_VOWEL) IsNot Nothing Then
+            outputVowel &= ChrW ( vowelBuffer( ConversionVowelBufferInfo.NORTH_VOWEL).khmerUnicode)
         End If
         If vowelBuffer(ConversionVowelBufferInfo.VARIOUS_SIGN) IsNot Nothing Then
             If vowelBuffer(ConversionVowelBufferInfo.EAST_VOWEL) Is Nothing Then
@@ -322,9 +319,9 @@ Public Class ConversionController
         Dim returnOutput As String = ""
         Dim newCon As Consonant = Nothing
 
-        If vowelbuffer(ConversionVowelBufferInfo.NOTH_VOWEL) isNot Nothing Then
+        If vowelbuffer(ConversionVowelBufferInfo.NORTH_VOWEL) isNot Nothing Then
             If vowelbuffer(ConversionVowelBufferInfo.SOUTH_VOWEL) isNot Nothing AndAlso vowelbuffer(ConversionVowelBufferInfo.SOUTH_VOWEL).khmerUnicode = DependentVowelSignSet.SRAK_U Then
-                If vowelbuffer(ConversionVowelBufferInfo.NOTH_VOWEL).khmerUnicode = VariousSignSet.NIKAHIT Then
+                If vowelbuffer(ConversionVowelBufferInfo.NORTH_VOWEL).khmerUnicode = VariousSignSet.NIKAHIT Then
                     If vowelbuffer(ConversionVowelBufferInfo.EAST_VOWEL) isNot Nothing AndAlso vowelbuffer(ConversionVowelBufferInfo.EAST_VOWEL).khmerUnicode = DependentVowelSignSet.SRAK_AA Then
                         newCon = chooseConsonant (coreBuffer)
                         If newCon Is Nothing Then
@@ -366,7 +363,6 @@ Public Class ConversionController
         Catch err As Exception
             MsgBox ("CORE:constant conflict error")
         End Try
-        i=0
         Try
             For i = 0 To ConversionVowelBufferInfo.SIZE-1
                 vowelBuffer(i) = Nothing

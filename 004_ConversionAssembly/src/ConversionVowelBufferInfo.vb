@@ -14,6 +14,6 @@ Public Class ConversionVowelBufferInfo
     Public Shared WEST_VOWEL As Byte = 0
     Public Shared EAST_VOWEL As Byte = 1
     Public Shared SOUTH_VOWEL As Byte = 2
-    Public Shared NOTH_VOWEL As Byte = 3
+    Public Shared NORTH_VOWEL As Byte = 3
     Public Shared VARIOUS_SIGN As Byte = 4
 End Class

@@ -4,7 +4,7 @@ Imports System.IO
 ''' Represent a conversion engine.
 ''' </summary>
 Public Class Engine
-	Protected dico As FontDictionary
+	Protected dictionary As FontDictionary
 	Private Const asteriskCode As Integer = &H2a
 	Private Const independentType As Byte = &H03
 	
@@ -15,27 +15,26 @@ Public Class Engine
 	''' the rest of the file.
 	''' </summary>
 	Public Sub New(ByVal fileName As String)
-		Dim ligne As String = ""
-		dico = new FontDictionary
-		Dim indexStr As Integer = 0
-		Dim unicodeBlocCharterInt As Integer = 0
-		Dim unicodeBlocTypeByte As Byte = 0
+		Dim line As String = ""
+		dictionary = new FontDictionary
+		Dim fontCode As Integer = 0
+		Dim unicodeCode As Integer = 0
+		Dim unicodeType As Byte = 0
 		Dim unicodeWType As UnicodeWithType
 		Dim thisStream As StreamReader
 		Try
 			thisStream = File.OpenText(fileName)
-			ligne = ""
 			Do
-				ligne = thisStream.readLine()
-				If Trim(ligne) <> "" AndAlso Trim(ligne).Substring(0,1)<> "#"  Then
-					ligne = Trim (ligne)
-					indexStr = CType ("&H" & ligne.Substring(0, 4), Integer)
-					unicodeBlocCharterInt = CType ("&H" & ligne.Substring(5, 4), Integer)
-					unicodeBlocTypeByte = CType ("&H" & ligne.Substring(10, 1), Byte)
-					unicodeWType = New UnicodeWithType( unicodeBlocCharterInt, unicodeBlocTypeByte)
-					dico.Add(indexStr, unicodeWType)
+				line = thisStream.readLine()
+				If Trim(line) <> "" AndAlso Trim(line).Substring(0,1)<> "#"  Then
+					line = Trim (line)
+					fontCode = CType ("&H" & line.Substring(0, 4), Integer)
+					unicodeCode = CType ("&H" & line.Substring(5, 4), Integer)
+					unicodeType = CType ("&H" & line.Substring(10, 1), Byte)
+					unicodeWType = New UnicodeWithType( unicodeCode, unicodeType)
+					dictionary.Add(fontCode, unicodeWType)
 				End If
-			Loop Until ligne Is Nothing
+			Loop Until line Is Nothing
 			Catch AE As ArgumentException
 				MsgBox ( AE.ToString())
 			Catch e As Exception
@@ -51,8 +50,8 @@ Public Class Engine
 	''' </summary>
 	Public Function getUnicode (index As Integer) As UnicodeWithType
 		If index >= &H20 Then
-			If dico.Contains ( index ) Then 
-				Return dico (index)
+			If dictionary.Contains ( index ) Then 
+				Return dictionary (index)
 			Else
 				Return New UnicodeWithType ( asteriskCode , independentType )
 			End If

@@ -2,16 +2,16 @@
 ''' Offer a model for a format string.
 ''' </summary>
 Public Class  FormatString
-	private stence, fN As String
+	private sentenceValue, fontNameValue As String
 	
 	Public Sub New(sentence_ As String, fontName_ As String)
-		stence = sentence_
-		fN = fontName_
+		sentenceValue = sentence_
+		fontNameValue = fontName_
 	End Sub
 	
 	Public Sub New()	
-		stence = ""
-		fN=""
+		sentenceValue = ""
+		fontNameValue=""
 	End Sub
 	
 	''' <summary>
@@ -19,25 +19,25 @@ Public Class  FormatString
 	''' array access throws.
 	''' </summary>
 	Public Function getCharacter (index As Integer) As Char
-		Dim chrs As Char() = stence.ToCharArray
+		Dim chrs As Char() = sentenceValue.ToCharArray
 		Return chrs ( index )
 	End Function
 	
 	Property sentence () As String
 		Get
-			Return stence
+			Return sentenceValue
 		End Get
 		Set (value As String)
-			stence = value
+			sentenceValue = value
 		End Set
 	End Property
 	
 	Property fontName () As String
 		Get
-			Return fN
+			Return fontNameValue
 		End Get
 		Set (value As String)
-			fN = value
+			fontNameValue = value
 		End Set
 	End Property
 End Class

@@ -27,9 +27,9 @@ Public Class NorthVowel
 
             Else
 
-                If (vowelBuffer(ConversionVowelBufferInfo.NOTH_VOWEL) Is Nothing) Then
+                If (vowelBuffer(ConversionVowelBufferInfo.NORTH_VOWEL) Is Nothing) Then
 
-                    vowelBuffer(ConversionVowelBufferInfo.NOTH_VOWEL) = Me
+                    vowelBuffer(ConversionVowelBufferInfo.NORTH_VOWEL) = Me
                     rCode = index + 1
                     currentState = TerminatorGraphInfo.NV
 

@@ -31,7 +31,7 @@ Public Class WestVowel
         Dim result As String = ""
         If vowelBuffer(ConversionVowelBufferInfo.WEST_VOWEL).khmerUnicode = DependentVowelSignSet.SRAK_E Then
             ' The combination depends the east vowel
-            If (vowelBuffer(ConversionVowelBufferInfo.NOTH_VOWEL) IsNot Nothing) AndAlso (vowelBuffer(ConversionVowelBufferInfo.NOTH_VOWEL).khmerUnicode = DependentVowelSignSet.SRAK_II) Then
+            If (vowelBuffer(ConversionVowelBufferInfo.NORTH_VOWEL) IsNot Nothing) AndAlso (vowelBuffer(ConversionVowelBufferInfo.NORTH_VOWEL).khmerUnicode = DependentVowelSignSet.SRAK_II) Then
                 result = ChrW(DependentVowelSignSet.SRAK_OE)
                 If vowelBuffer(ConversionVowelBufferInfo.EAST_VOWEL) IsNot Nothing Then
                     result += ChrW(vowelBuffer(ConversionVowelBufferInfo.EAST_VOWEL).khmerUnicode)
@@ -60,8 +60,8 @@ Public Class WestVowel
                     If vowelBuffer(ConversionVowelBufferInfo.SOUTH_VOWEL) IsNot Nothing Then
                         result += ChrW(vowelBuffer(ConversionVowelBufferInfo.SOUTH_VOWEL).khmerUnicode)
                     End If
-                    If vowelBuffer(ConversionVowelBufferInfo.NOTH_VOWEL) IsNot Nothing Then
-                        result += ChrW(vowelBuffer(ConversionVowelBufferInfo.NOTH_VOWEL).khmerUnicode)
+                    If vowelBuffer(ConversionVowelBufferInfo.NORTH_VOWEL) IsNot Nothing Then
+                        result += ChrW(vowelBuffer(ConversionVowelBufferInfo.NORTH_VOWEL).khmerUnicode)
                     End If
                 Else
                     result = ""
