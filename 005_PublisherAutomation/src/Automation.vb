@@ -24,15 +24,15 @@ Public Class Automation
         ' The dialog result is not checked. FileName is empty only until a file has been picked,
         ' so a later cancel keeps the earlier pick.
         Me.OFD.ShowDialog()
-        If (Me.OFD.FileName.ToString.Trim = "") Then
+        If (Me.OFD.FileName.Trim = "") Then
             hasActiveApplication = False
             hasActiveDocument = False
         Else
-            Me.txtBrowse.Text = Me.OFD.FileName.ToString
+            Me.txtBrowse.Text = Me.OFD.FileName
             ' Inserts "(Unicode)" before the last dot, so "C:\docs\a.pub" becomes
             ' "C:\docs\a(Unicode).pub". The OFD filter expects a dot; with none, LastIndexOf
             ' returns -1 and Insert throws.
-            Me.txtSaveAs.Text = (Me.txtBrowse.Text.ToString.Insert(Me.txtBrowse.Text.ToString.LastIndexOf("."), "(Unicode)"))
+            Me.txtSaveAs.Text = (Me.txtBrowse.Text.Insert(Me.txtBrowse.Text.LastIndexOf("."), "(Unicode)"))
             Me.btnConvert.Select()
             hasActiveApplication = True
             hasActiveDocument = True
@@ -42,9 +42,9 @@ Public Class Automation
 
     Private Sub btnSaveAs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveAs.Click
         Me.SFD.ShowDialog()
-        If (Me.SFD.FileName.ToString.Trim = "") Then
+        If (Me.SFD.FileName.Trim = "") Then
         Else
-            Me.txtSaveAs.Text = Me.SFD.FileName.ToString
+            Me.txtSaveAs.Text = Me.SFD.FileName
             Me.btnConvert.Select()
         End If
 
@@ -86,8 +86,8 @@ Public Class Automation
                     Exit Sub
                 Else
                     Me.txtBrowse.Text = myPublisher.ActiveDocument.FullName
-                    Me.txtSaveAs.Text = Me.txtBrowse.Text.ToString.ToString _
-                                        .Insert(Me.txtBrowse.Text.ToString.LastIndexOf("."), "(Unicode)")
+                    Me.txtSaveAs.Text = Me.txtBrowse.Text _
+                                        .Insert(Me.txtBrowse.Text.LastIndexOf("."), "(Unicode)")
                     myDocument = myPublisher.ActiveDocument
                     hasActiveDocument = True
                     hasActiveApplication = True
@@ -106,7 +106,7 @@ Public Class Automation
         ' PBar.Maximum is 1000, so a value below it while the caption still reads "Stop Conversion
         ' Process" means the window was closed during a run. The partly converted copy is saved
         ' and closed, and any failure is ignored so closing still goes ahead.
-        If (Me.PBar.Value < 1000) And (btnConvert.Text.ToString = "Stop Conversion Process") Then
+        If (Me.PBar.Value < 1000) And (btnConvert.Text = "Stop Conversion Process") Then
             Try
                 myDocument.Save()
                 myDocument.Close()
@@ -167,16 +167,16 @@ Public Class Automation
                         Me.btnSaveAs.Select()
                     Else
                         If hasActiveDocument Then
-                            If ExistsDocument(Me.txtBrowse.Text.ToString) Then
+                            If ExistsDocument(Me.txtBrowse.Text) Then
                                 'This document is already open in Publisher
                                 Try
                                     ' The document is taken by path from Documents rather than
                                     ' from ActiveDocument, so the edits go to the file named in
                                     ' txtBrowse.
-                                    myDocument = myPublisher.Documents(GetIndexOf(Me.txtBrowse.Text.ToString))
-                                    If (System.IO.File.Exists(Me.txtSaveAs.Text.ToString)) Then
+                                    myDocument = myPublisher.Documents(GetIndexOf(Me.txtBrowse.Text))
+                                    If (System.IO.File.Exists(Me.txtSaveAs.Text)) Then
                                         If MsgBox( _
-                                                "The file [" & Me.txtSaveAs.Text.ToString & _
+                                                "The file [" & Me.txtSaveAs.Text & _
                                                 "] already exists," & vbNewLine & _
                                         "Do you want to over wirte this file?", _
                                         MsgBoxStyle.YesNo, "Pubisher Khmer standardization") = MsgBoxResult.No Then
@@ -188,17 +188,17 @@ Public Class Automation
                                             Exit Sub
                                         Else
                                             ' Close the target file if it is open, unless it is the source
-                                            If ExistsDocument(Me.txtSaveAs.Text.ToString) = True And Me.txtSaveAs.Text <> Me.txtBrowse.Text Then
+                                            If ExistsDocument(Me.txtSaveAs.Text) = True And Me.txtSaveAs.Text <> Me.txtBrowse.Text Then
                                                 ' An open target document is closed before SaveAs
                                                 ' overwrites its file.
-                                                myPublisher.Documents(GetIndexOf(Me.txtSaveAs.Text.ToString)).Close()
+                                                myPublisher.Documents(GetIndexOf(Me.txtSaveAs.Text)).Close()
                                             End If
                                         End If
                                     End If
                                     ' SaveAs comes before Convert so the conversion edits and
                                     ' saves the copy at txtSaveAs. The source file stays as it was
                                     ' on disk.
-                                    myDocument.SaveAs(Me.txtSaveAs.Text.ToString, PbFileFormat.pbFilePublication, True)
+                                    myDocument.SaveAs(Me.txtSaveAs.Text, PbFileFormat.pbFilePublication, True)
                                     ' Progress starts at 10 of the 1000 maximum before Convert
                                     ' runs.
                                     PBar.Value = 10
@@ -215,12 +215,12 @@ Public Class Automation
                                 Try
                                     'This document is not open yet
                                     myDocument = _
-                                    myPublisher.Open(Me.txtBrowse.Text.ToString, False, True, _
-                                                     CType(1, PbSaveOptions))
+                                    myPublisher.Open(Me.txtBrowse.Text, False, True, _
+                                                     PbSaveOptions.pbPromptToSaveChanges)
 
-                                    If (System.IO.File.Exists(Me.txtSaveAs.Text.ToString)) Then
+                                    If (System.IO.File.Exists(Me.txtSaveAs.Text)) Then
                                         If MsgBox( _
-                                                "The file [" & Me.txtSaveAs.Text.ToString & _
+                                                "The file [" & Me.txtSaveAs.Text & _
                                                 "] already exists," & vbNewLine & _
                                         "Do you want to over wirte this file?", _
                                         MsgBoxStyle.YesNo, "Pubisher Khmer standardization") = MsgBoxResult.No Then
@@ -233,12 +233,12 @@ Public Class Automation
                                             Exit Sub
                                         Else
                                             ' Close the target file if it is open, unless it is the source
-                                            If ExistsDocument(Me.txtSaveAs.Text.ToString) = True And Me.txtSaveAs.Text <> Me.txtBrowse.Text Then
-                                                myPublisher.Documents(GetIndexOf(Me.txtSaveAs.Text.ToString)).Close()
+                                            If ExistsDocument(Me.txtSaveAs.Text) = True And Me.txtSaveAs.Text <> Me.txtBrowse.Text Then
+                                                myPublisher.Documents(GetIndexOf(Me.txtSaveAs.Text)).Close()
                                             End If
                                         End If
                                     End If
-                                    myDocument.SaveAs(Me.txtSaveAs.Text.ToString, PbFileFormat.pbFilePublication, True)
+                                    myDocument.SaveAs(Me.txtSaveAs.Text, PbFileFormat.pbFilePublication, True)
                                     PBar.Value = 10
                                     Convert(Me)
                                     myDocument.Save()
@@ -261,8 +261,6 @@ Public Class Automation
                 Me.btnBrowse.Enabled = True
                 Me.btnSaveAs.Enabled = True
             Case "Stop Conversion Process"
-                Dim SaveAs As String
-                SaveAs = Me.txtSaveAs.Text.ToString
                 Me.btnConvert.Text = "Convert to Unicode"
                 Me.btnBrowse.Enabled = True
                 Me.btnSaveAs.Enabled = True

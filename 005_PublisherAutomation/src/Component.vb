@@ -25,7 +25,7 @@ Module Component
     Public Function GetIndexOf(ByVal pDocName As String) As Integer
         Dim i As Integer
         For i = 1 To myPublisher.Documents.Count
-            If pDocName = CType(myPublisher.Documents.Item(i), Publisher.Document).FullName Then
+            If pDocName = myPublisher.Documents.Item(i).FullName Then
                 Return i
             End If
         Next
@@ -34,7 +34,7 @@ Module Component
     Public Function ExistsDocument(ByVal pDocName As String) As Boolean
         Dim i As Integer
         For i = 1 To myPublisher.Documents.Count
-            If pDocName = CType(myPublisher.Documents.Item(i), Publisher.Document).FullName.ToString Then
+            If pDocName = myPublisher.Documents.Item(i).FullName Then
                 Return True
             End If
         Next
@@ -128,7 +128,7 @@ Module Component
 
                 For iIndexShape = 1 To iPage.Shapes.Count
                     If iPage.Shapes.Item(iIndexShape).Type = Publisher.PbShapeType.pbGroup Then
-                        ConvertRecus(iPage.Shapes.Item(iIndexShape).GroupItems)
+                        ConvertRecursive(iPage.Shapes.Item(iIndexShape).GroupItems)
                     Else
                         ConvertInShape(iPage.Shapes.Item(iIndexShape))
                     End If
@@ -159,19 +159,18 @@ Module Component
     ''' parGroup is late-bound; a nested group is walked through its GroupItems, so groups at any
     ''' depth are recursed.
     ''' </summary>
-    Public Sub ConvertRecus(ByRef parGroup As Object)
+    Public Sub ConvertRecursive(ByRef parGroup As Object)
         Dim zIndex As Integer
         Dim iShape As Publisher.Shape
-        Dim iSlideTemp, iShapeTemp As Object
+        Dim iGroupItems As Object
         If Terminate Then Exit Sub
 
         For zIndex = 1 To parGroup.Count
             If parGroup.Item(zIndex).Type = Publisher.PbShapeType.pbGroup Then
-                iSlideTemp = parGroup.Item(zIndex).GroupItems
-                ConvertRecus(iSlideTemp)
+                iGroupItems = parGroup.Item(zIndex).GroupItems
+                ConvertRecursive(iGroupItems)
             Else
-                iShapeTemp = parGroup.Item(zIndex)
-                iShape = iShapeTemp
+                iShape = parGroup.Item(zIndex)
                 ConvertInShape(iShape)
             End If
         Next
@@ -410,33 +409,33 @@ Module Component
     Public Function generateFontName(ByVal pfontname As String) As String
         System.Windows.Forms.Application.DoEvents()
         If Terminate Then Exit Function
-        Dim s1, s2 As String
+        Dim prefix, part As String
         ' Names shorter than 4 characters make Substring throw; Limon names need at least 7
         ' characters and ABC- names at least 8.
-        s1 = pfontname.Substring(0, 4).ToUpper
+        prefix = pfontname.Substring(0, 4).ToUpper
         ' Matching here ignores case, unlike ifKhmerfont. Limon, ABC- or Khek names that are not
         ' listed fall through, and the function returns Nothing.
-        If s1 = "LIMO" Then
+        If prefix = "LIMO" Then
             ' The seventh character picks the family: F or R maps to Khmer Mool, and S maps to
             ' Khmer Kep.
-            s2 = pfontname.Substring(6, 1).ToUpper
-            If s2 = "F" Or s2 = "R" Then
+            part = pfontname.Substring(6, 1).ToUpper
+            If part = "F" Or part = "R" Then
                 Return "Khmer Mool"
-            ElseIf s2 = "S" Then
+            ElseIf part = "S" Then
                 Return "Khmer Kep"
             End If
-        ElseIf s1 = "ABC-" Then
-            s2 = pfontname.Substring(4, 4).ToUpper
-            If s2 = "FANC" Or s2 = "HEAD" Then
+        ElseIf prefix = "ABC-" Then
+            part = pfontname.Substring(4, 4).ToUpper
+            If part = "FANC" Or part = "HEAD" Then
                 Return "Khmer Mool"
-            ElseIf s2 = "TEXT" Then
+            ElseIf part = "TEXT" Then
                 Return "Khmer Kep"
             End If
 
-        ElseIf s1 = "KHEK" Then
+        ElseIf prefix = "KHEK" Then
             ' Khek names are matched as whole names.
-            s2 = pfontname.ToUpper
-            Select Case s2
+            part = pfontname.ToUpper
+            Select Case part
                 '************************** IF SYTEM IS Khmer Mool FONTS *******************************
                 Case "KHEK HUYSAVY", "KHEK MOOL", "KHEK WAT SANGKER"
                     Return "Khmer Mool"
@@ -446,9 +445,9 @@ Module Component
 
             End Select
         Else
-            If s1 = "ABCT" Then ' TEXT character face
+            If prefix = "ABCT" Then ' TEXT character face
                 Return "Khmer Kep"
-            ElseIf s1 = "ABCH" Or s1 = "ABCF" Then ' Mool Fond and Head font system
+            ElseIf prefix = "ABCH" Or prefix = "ABCF" Then ' Mool Fond and Head font system
                 Return "Khmer Mool"
             End If
             ' Any other name, including non-Khmer fonts, is returned unchanged.
@@ -463,9 +462,9 @@ Module Component
     ''' </summary>
     Public Function generateFontSize(ByVal parText As Publisher.TextRange) As Single
         If Terminate Then Exit Function
-        Dim strfont As String
-        strfont = Left(parText.Characters(1, 1).Font.Name, 4)
-        Select Case strfont
+        Dim prefix As String
+        prefix = Left(parText.Characters(1, 1).Font.Name, 4)
+        Select Case prefix
             Case "Limo"
                 ' Limon sizes are halved, so 24 pt becomes 12 pt; ABC fonts are scaled by 0.6, so
                 ' 20 pt becomes 12 pt; Khek sizes are kept.
@@ -489,9 +488,9 @@ Module Component
         ' DoEvents here lets the cancel button set Terminate during long scans.
         System.Windows.Forms.Application.DoEvents()
         If Terminate Then Exit Function
-        Dim strfont As String
-        strfont = Left(strfontname, 4)
-        Select Case strfont
+        Dim prefix As String
+        prefix = Left(strfontname, 4)
+        Select Case prefix
             Case "Limo", "ABC-", "Khek"
                 Return True
             Case Else
