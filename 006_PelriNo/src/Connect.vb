@@ -109,8 +109,6 @@ Public Class Connect
 
         applicationObject = application
         addInInstance = addInInst
-        applicationObject = application
-        addInInstance = addInInst
 
         ' When the add-in is loaded after the host has started, OnStartupComplete is not
         ' raised, so the button is added here.
@@ -127,13 +125,13 @@ Public Class Connect
         If applicationObject.name = "Microsoft Word" Then
             ' Shell returns at once with the converter shown normally. It does not wait for
             ' the converter to finish.
-            Shell("C:\Program Files\Example Vendor\Unicode Conversion\wordautomation.exe", 1)
+            Shell("C:\Program Files\Example Vendor\Unicode Conversion\wordautomation.exe", AppWinStyle.NormalFocus)
 
         ElseIf applicationObject.name = "Microsoft Excel" Then
-            Shell("C:\Program Files\Example Vendor\Unicode Conversion\excelautomation.exe", 1)
+            Shell("C:\Program Files\Example Vendor\Unicode Conversion\excelautomation.exe", AppWinStyle.NormalFocus)
 
         ElseIf applicationObject.name = "Microsoft PowerPoint" Then
-            Shell("C:\Program Files\Example Vendor\Unicode Conversion\powerpointautomation.exe", 1)
+            Shell("C:\Program Files\Example Vendor\Unicode Conversion\powerpointautomation.exe", AppWinStyle.NormalFocus)
 
         ElseIf applicationObject.name = "Outlook" Then
             ' Only one message can be exported, because every run writes the same temp.htm.
@@ -174,17 +172,16 @@ Public Class Connect
                 End If
 
                 System.IO.Directory.SetCurrentDirectory("C:\Program Files\Example Vendor\Unicode Conversion")
-                Shell("C:\Program Files\Example Vendor\Unicode Conversion\outlookautomation.exe", 1)
+                Shell("C:\Program Files\Example Vendor\Unicode Conversion\outlookautomation.exe", AppWinStyle.NormalFocus)
 
             ElseIf applicationObject.ActiveExplorer.Selection.Count > 1 Then
-                ' 48 shows the exclamation icon.
-                MsgBox("Please, select only one mail.", 48)
+                MsgBox("Please, select only one mail.", MsgBoxStyle.Exclamation)
             Else
-                MsgBox("No mail selected.", 48)
+                MsgBox("No mail selected.", MsgBoxStyle.Exclamation)
             End If
 
         ElseIf applicationObject.name = "Microsoft Publisher" Then
-            Shell("C:\Program Files\Example Vendor\Unicode Conversion\publisherautomation.exe", 1)
+            Shell("C:\Program Files\Example Vendor\Unicode Conversion\publisherautomation.exe", AppWinStyle.NormalFocus)
         End If
 
     End Sub
