@@ -33,7 +33,7 @@ Partial Class Form1
     Friend WithEvents radioLimon As System.Windows.Forms.RadioButton
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents engineLabel As System.Windows.Forms.Label
-    Friend WithEvents radionABCZS As System.Windows.Forms.RadioButton
+    Friend WithEvents radioABCZS As System.Windows.Forms.RadioButton
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.NonUnicodeTextArea = New System.Windows.Forms.RichTextBox
         Me.unicodeTextArea = New System.Windows.Forms.RichTextBox
@@ -44,7 +44,7 @@ Partial Class Form1
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog
         Me.clearBtn = New System.Windows.Forms.Button
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
-        Me.radionABCZS = New System.Windows.Forms.RadioButton
+        Me.radioABCZS = New System.Windows.Forms.RadioButton
         Me.radioKhek = New System.Windows.Forms.RadioButton
         Me.radioABC = New System.Windows.Forms.RadioButton
         Me.radioLimon = New System.Windows.Forms.RadioButton
@@ -118,7 +118,7 @@ Partial Class Form1
         '
         'GroupBox1
         '
-        Me.GroupBox1.Controls.Add(Me.radionABCZS)
+        Me.GroupBox1.Controls.Add(Me.radioABCZS)
         Me.GroupBox1.Controls.Add(Me.radioKhek)
         Me.GroupBox1.Controls.Add(Me.radioABC)
         Me.GroupBox1.Controls.Add(Me.radioLimon)
@@ -130,13 +130,13 @@ Partial Class Form1
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "Choose Font"
         '
-        'radionABCZS
+        'radioABCZS
         '
-        Me.radionABCZS.Location = New System.Drawing.Point(320, 21)
-        Me.radionABCZS.Name = "radionABCZS"
-        Me.radionABCZS.Size = New System.Drawing.Size(120, 24)
-        Me.radionABCZS.TabIndex = 3
-        Me.radionABCZS.Text = "ABC Zero SPACE"
+        Me.radioABCZS.Location = New System.Drawing.Point(320, 21)
+        Me.radioABCZS.Name = "radioABCZS"
+        Me.radioABCZS.Size = New System.Drawing.Size(120, 24)
+        Me.radioABCZS.TabIndex = 3
+        Me.radioABCZS.Text = "ABC Zero SPACE"
         '
         'radioKhek
         '

@@ -29,7 +29,6 @@ Public Class Form1
         ' The same input object is reused on every click: the text is refreshed here, and the font
         ' name keeps the last radio selection.
         input.sentence = NonUnicodeTextArea.Text
-        Dim tipList As New Collection
         Dim resultString As ConversionAssembly.FormatString = cc.toUnicode(input)
         unicodeTextArea.Text = resultString.sentence
     End Sub
@@ -46,25 +45,25 @@ Public Class Form1
     ''' handlers write the same three settings, so whichever handler runs last decides the font.
     ''' </summary>
     Private Sub radioLimon_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radioLimon.CheckedChanged
-        NonUnicodeTextArea.Font = New Font("Limon S1", 20, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
+        NonUnicodeTextArea.Font = New Font("Limon S1", 20, FontStyle.Regular, GraphicsUnit.Point, 0)
         engineLabel.Text = "Limon Engine"
         input.fontName = "Limon S1"
     End Sub
 
     Private Sub radioABC_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radioABC.CheckedChanged
-        NonUnicodeTextArea.Font = New Font("ABC-FANCY-01", 20, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
+        NonUnicodeTextArea.Font = New Font("ABC-FANCY-01", 20, FontStyle.Regular, GraphicsUnit.Point, 0)
         engineLabel.Text = "ABC Engine"
         input.fontName = "ABC-FANCY-01"
     End Sub
 
     Private Sub radioKhek_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radioKhek.CheckedChanged
-        NonUnicodeTextArea.Font = New Font("Khek Anlongvill", 20, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
+        NonUnicodeTextArea.Font = New Font("Khek Anlongvill", 20, FontStyle.Regular, GraphicsUnit.Point, 0)
         engineLabel.Text = "Khek Engine"
         input.fontName = "Khek Anlongvill"
     End Sub
 
-    Private Sub radionABCZS_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radionABCZS.CheckedChanged
-        NonUnicodeTextArea.Font = New Font("ABC-FANCY-01A", 20, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
+    Private Sub radioABCZS_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radioABCZS.CheckedChanged
+        NonUnicodeTextArea.Font = New Font("ABC-FANCY-01A", 20, FontStyle.Regular, GraphicsUnit.Point, 0)
         engineLabel.Text = "ABC Zero Space Engine"
         input.fontName = "ABC-FANCY-01A"
     End Sub
