@@ -28,7 +28,7 @@ Module component
     Private Sub convertMixFormat(ByRef parRange As Excel.Range)
         'get that string except specify font file
 
-        Dim i As Integer, j As Integer, z As Integer, tempS As New String("")
+        Dim i As Integer, j As Integer, z As Integer
         ' A failing Excel call moves on to the next statement, so one bad character does not stop
         ' the cell.
         On Error Resume Next
@@ -46,8 +46,7 @@ Module component
                 strFSUnicode = Form1.ConvertToUnicode.toUnicode(strFSNonUnicode)
                 parRange.Characters(i, z).Font.Size = GenerateSize(parRange.Characters(i, z).Font.Name, parRange.Characters(i, z).Font.Size)
                 parRange.Characters(i, z).Font.Name = GenerateFontName(parRange.Characters(i, z).Font.Name)
-                tempS = strFSUnicode.sentence
-                parRange.Characters(i, z).Text = tempS
+                parRange.Characters(i, z).Text = strFSUnicode.sentence
                 i = i + strFSUnicode.sentence.Length - 1
                 ' The replacement changes the cell's character count, so the bound is read again.
                 j = parRange.Characters.Count
@@ -64,7 +63,7 @@ Module component
     ''' </summary>
     Private Function ifSingleFormat(ByVal parRange As Excel.Range, Optional ByVal parIndexFrom As Integer = 1) As Boolean
         Dim i As Integer, j As Integer, ft As String, clr As Double
-        Dim ID(5) As Microsoft.Office.Core.MsoTriState
+        Dim fontStyle(5) As Microsoft.Office.Core.MsoTriState
         On Error Resume Next
 
         i = parIndexFrom
@@ -72,11 +71,11 @@ Module component
         With parRange.Characters(i, 1)
             ft = GenerateFontName(.Font.Name)
             clr = .Font.Color
-            ID(0) = .Font.Bold
-            ID(1) = .Font.Italic
-            ID(2) = .Font.Underline
-            ID(3) = .Font.Superscript
-            ID(4) = .Font.Subscript
+            fontStyle(0) = .Font.Bold
+            fontStyle(1) = .Font.Italic
+            fontStyle(2) = .Font.Underline
+            fontStyle(3) = .Font.Superscript
+            fontStyle(4) = .Font.Subscript
             i = i + 1
 
             While i <= j
@@ -85,11 +84,11 @@ Module component
                 With parRange.Characters(i, 1)
                     If (GenerateFontName(.Font.Name) <> ft) Or _
                          (clr <> .Font.Color) Or _
-                         (ID(0) <> .Font.Bold) Or _
-                         (ID(1) <> .Font.Italic) Or _
-                         (ID(2) <> .Font.Underline) Or _
-                         (ID(3) <> .Font.Superscript) Or _
-                         (ID(4) <> .Font.Subscript) Then
+                         (fontStyle(0) <> .Font.Bold) Or _
+                         (fontStyle(1) <> .Font.Italic) Or _
+                         (fontStyle(2) <> .Font.Underline) Or _
+                         (fontStyle(3) <> .Font.Superscript) Or _
+                         (fontStyle(4) <> .Font.Subscript) Then
                         Return False
                     End If
                 End With
@@ -106,32 +105,32 @@ Module component
     ''' Substring, or a stop returns Nothing.
     ''' </summary>
     Public Function GenerateFontName(ByVal parFontName As String) As String
-        Dim h As String
-        Dim s As String
+        Dim prefix As String
+        Dim part As String
         System.Windows.Forms.Application.DoEvents()
         If skip Then Exit Function
         Try
 
 
-            h = Microsoft.VisualBasic.Left(parFontName, 4)
-            If h = "Limo" Then
+            prefix = Microsoft.VisualBasic.Left(parFontName, 4)
+            If prefix = "Limo" Then
                 'check R or F or S
-                s = parFontName.Substring(6, 1)
-                If s = "R" Or s = "F" Then
+                part = parFontName.Substring(6, 1)
+                If part = "R" Or part = "F" Then
                     Return "Khmer Mool"
-                ElseIf s = "S" Then
+                ElseIf part = "S" Then
                     Return "Khmer Kep"
                 End If
-            ElseIf h = "ABC-" Then
+            ElseIf prefix = "ABC-" Then
                 ' The four characters after the prefix: "ABC-TEXT-01" gives "TEXT".
-                s = parFontName.Substring(4, 4)
-                If s = "FANC" Or s = "HEAD" Then
+                part = parFontName.Substring(4, 4)
+                If part = "FANC" Or part = "HEAD" Then
                     Return "Khmer Mool"
-                ElseIf s = "TEXT" Then
+                ElseIf part = "TEXT" Then
                     Return "Khmer Kep"
                 End If
                 'ABC
-            ElseIf h = "Khek" Then
+            ElseIf prefix = "Khek" Then
                 If parFontName = "Khek Huysavy" Or parFontName = "Khek Mool" Or parFontName = "Khek Wat Sangker" Then
                     Return "Khmer Mool"
                 ElseIf parFontName = "Khek Anlongvill" Or parFontName = "Khek Battambang" Or parFontName = "Khek Riel" Or parFontName = "Khek Sambot" Or parFontName = "Khek Samreth" Or parFontName = "Khek Sangker" Or parFontName = "Khek Sattawat" Or parFontName = "Khek Sovannak" Or parFontName = "Khek Vannserey" Then
@@ -151,21 +150,21 @@ Module component
     ''' gives 7, raised to 8, and ABC- 18 gives 10.8. Khek and other fonts keep their size.
     ''' </summary>
     Public Function GenerateSize(ByVal parFontName As String, ByVal parSize As Double) As Double
-        Dim h As String
+        Dim prefix As String
         System.Windows.Forms.Application.DoEvents()
         If skip Then Exit Function
         Try
             ' Names shorter than four characters throw here and the function returns 0. The caller
             ' in this module passes only names that passed ifKhmerFont.
-            h = parFontName.Substring(0, 4)
-            If h = "Limo" Then
+            prefix = parFontName.Substring(0, 4)
+            If prefix = "Limo" Then
                 If (parSize * 0.5) < 8 Then
                     Return 8
                 Else
                     Return (parSize * 0.5)
                 End If
 
-            ElseIf h = "ABC-" Then
+            ElseIf prefix = "ABC-" Then
                 If (parSize * 0.6) < 8 Then
                     Return 8
                 Else
@@ -181,42 +180,42 @@ Module component
     End Function
 
     Public Function SLength(ByVal parText As Excel.Range, ByVal parIndexFrom As Integer) As Integer
-        Dim i As Integer, j As Integer, ft As String
-        Dim ID(5) As Microsoft.Office.Core.MsoTriState
+        Dim i As Integer, iFontColor As Integer, strFont As String
+        Dim fontStyle(5) As Microsoft.Office.Core.MsoTriState
         If skip Then Exit Function
         Try
             With parText.Characters(parIndexFrom, 1)
-                j = .Font.Color
-                ID(0) = parText.Characters(parIndexFrom, 1).Font.Bold
-                ID(1) = parText.Characters(parIndexFrom, 1).Font.Italic
-                ID(2) = parText.Characters(parIndexFrom, 1).Font.Underline
+                iFontColor = .Font.Color
+                fontStyle(0) = parText.Characters(parIndexFrom, 1).Font.Bold
+                fontStyle(1) = parText.Characters(parIndexFrom, 1).Font.Italic
+                fontStyle(2) = parText.Characters(parIndexFrom, 1).Font.Underline
 
                 i = parIndexFrom
                 ' A start on the last character is a run of one.
                 If (i = parText.Characters.Count) Then Return 1
 
 
-                Dim Fi As Excel.Characters
-                Fi = parText.Characters(i, 1)   'change font name if first character is limon
-                Select Case Microsoft.VisualBasic.Left(Fi.Font.Name, 4)
+                Dim iCharacter As Excel.Characters
+                iCharacter = parText.Characters(i, 1)   'change font name if first character is limon
+                Select Case Microsoft.VisualBasic.Left(iCharacter.Font.Name, 4)
                     Case "Limo"
                         Try
-                            ft = Fi.Font.Name
+                            strFont = iCharacter.Font.Name
                             i = i + 1
                             While i <= parText.Characters.Count
                                 System.Windows.Forms.Application.DoEvents()
                                 If skip Then Exit Function
-                                Fi = parText.Characters(i, 1)
+                                iCharacter = parText.Characters(i, 1)
                                 ' Source names are compared, so a run keeps one legacy font and its
                                 ' font name can be read: "Limon F1" and "Limon R2" make two runs.
-                                If ft <> Fi.Font.Name Then Return i - parIndexFrom
-                                If (j <> Fi.Font.Color) Or _
-                                   (ID(0) <> Fi.Font.Bold) Or _
-                                   (ID(1) <> Fi.Font.Italic) Or _
-                                   (ID(2) <> Fi.Font.Underline) Then Return i - parIndexFrom
+                                If strFont <> iCharacter.Font.Name Then Return i - parIndexFrom
+                                If (iFontColor <> iCharacter.Font.Color) Or _
+                                   (fontStyle(0) <> iCharacter.Font.Bold) Or _
+                                   (fontStyle(1) <> iCharacter.Font.Italic) Or _
+                                   (fontStyle(2) <> iCharacter.Font.Underline) Then Return i - parIndexFrom
                                 ' The run also stays within the Limon family, checked on the
                                 ' five-letter prefix.
-                                If Not (Microsoft.VisualBasic.Left(Fi.Font.Name, 5) = "Limon") Then Return i - parIndexFrom
+                                If Not (Microsoft.VisualBasic.Left(iCharacter.Font.Name, 5) = "Limon") Then Return i - parIndexFrom
                                 i = i + 1
                             End While
 
@@ -225,18 +224,18 @@ Module component
                         End Try
                     Case "ABC-"
                         Try
-                            ft = Fi.Font.Name
+                            strFont = iCharacter.Font.Name
                             i = i + 1
                             While i <= parText.Characters.Count
                                 System.Windows.Forms.Application.DoEvents()
                                 If skip Then Exit Function
-                                Fi = parText.Characters(i, 1)
-                                If ft <> Fi.Font.Name Then Return i - parIndexFrom
-                                If (j <> Fi.Font.Color) Or _
-                                    (ID(0) <> Fi.Font.Bold) Or _
-                                    (ID(1) <> Fi.Font.Italic) Or _
-                                    (ID(2) <> Fi.Font.Underline) Then Return i - parIndexFrom
-                                If Not (Microsoft.VisualBasic.Left(Fi.Font.Name, 4) = "ABC-") Then Return i - parIndexFrom
+                                iCharacter = parText.Characters(i, 1)
+                                If strFont <> iCharacter.Font.Name Then Return i - parIndexFrom
+                                If (iFontColor <> iCharacter.Font.Color) Or _
+                                    (fontStyle(0) <> iCharacter.Font.Bold) Or _
+                                    (fontStyle(1) <> iCharacter.Font.Italic) Or _
+                                    (fontStyle(2) <> iCharacter.Font.Underline) Then Return i - parIndexFrom
+                                If Not (Microsoft.VisualBasic.Left(iCharacter.Font.Name, 4) = "ABC-") Then Return i - parIndexFrom
                                 i = i + 1
                             End While
 
@@ -245,18 +244,18 @@ Module component
                         End Try
                     Case "Khek"
                         Try
-                            ft = Fi.Font.Name
+                            strFont = iCharacter.Font.Name
                             i = i + 1
                             While i <= parText.Characters.Count
                                 System.Windows.Forms.Application.DoEvents()
                                 If skip Then Exit Function
-                                Fi = parText.Characters(i, 1)
-                                If ft <> Fi.Font.Name Then Return i - parIndexFrom
-                                If (j <> Fi.Font.Color) Or _
-                                    (ID(0) <> Fi.Font.Bold) Or _
-                                    (ID(1) <> Fi.Font.Italic) Or _
-                                    (ID(2) <> Fi.Font.Underline) Then Return i - parIndexFrom
-                                If Not (Microsoft.VisualBasic.Left(Fi.Font.Name, 4) = "Khek") Then Return i - parIndexFrom
+                                iCharacter = parText.Characters(i, 1)
+                                If strFont <> iCharacter.Font.Name Then Return i - parIndexFrom
+                                If (iFontColor <> iCharacter.Font.Color) Or _
+                                    (fontStyle(0) <> iCharacter.Font.Bold) Or _
+                                    (fontStyle(1) <> iCharacter.Font.Italic) Or _
+                                    (fontStyle(2) <> iCharacter.Font.Underline) Then Return i - parIndexFrom
+                                If Not (Microsoft.VisualBasic.Left(iCharacter.Font.Name, 4) = "Khek") Then Return i - parIndexFrom
                                 i = i + 1
                             End While
 
@@ -279,10 +278,10 @@ Module component
     ''' throwing, so such names give False.
     ''' </summary>
     Public Function ifKhmerFont(ByVal parFontName As String) As Boolean
-        Dim h As String
+        Dim prefix As String
         Try
-            h = Microsoft.VisualBasic.Left(parFontName, 4)
-            If h = "Limo" OrElse h = "Khek" OrElse h = "ABC-" Then
+            prefix = Microsoft.VisualBasic.Left(parFontName, 4)
+            If prefix = "Limo" OrElse prefix = "Khek" OrElse prefix = "ABC-" Then
                 Return True
             Else
                 Return False
@@ -296,18 +295,18 @@ Module component
     Private Sub ScanAndConvertMixFont(ByRef myxlApp As Excel.Application, ByRef frmMe As Form1)
         Dim i As Integer, j As Integer
         Dim mySheet As Excel.Worksheet
-        Dim sCellGroup As Excel.Range
+        Dim cell As Excel.Range
         On Error Resume Next
 
         Dim dtmStart As DateTime = DateTime.Now()
-        Dim mycell As Long 'cell check
-        mycell = 0
+        Dim cellCount As Long 'cell check
+        cellCount = 0
         ' The first pass totals the used cells of every sheet so each cell's share of the bar is
         ' known.
         For Each mySheet In myxlApp.ActiveWorkbook.Worksheets
-            mycell += mySheet.UsedRange.Cells.Count
+            cellCount += mySheet.UsedRange.Cells.Count
         Next
-        Dim dd As Double = 0
+        Dim progress As Double = 0
         For Each mySheet In myxlApp.ActiveWorkbook.Worksheets
             ' Item(j, i) counts from the used range's top-left cell, not from A1.
             For j = 1 To mySheet.UsedRange.Rows.Count
@@ -315,26 +314,26 @@ Module component
                     System.Windows.Forms.Application.DoEvents()
                     If skip Then Exit Sub
 
-                    sCellGroup = mySheet.UsedRange.Item(j, i)
+                    cell = mySheet.UsedRange.Item(j, i)
                     ' Excel reports a null font name for a cell whose characters use more than one
                     ' font; such non-empty cells are converted character by character.
-                    If Not (sCellGroup.Text = "") And IsDBNull(sCellGroup.Font.Name) Then
-                        convertMixFormat(sCellGroup)
+                    If Not (cell.Text = "") And IsDBNull(cell.Font.Name) Then
+                        convertMixFormat(cell)
 
                     Else
-                        If ifKhmerFont(sCellGroup.Font.Name) Then
+                        If ifKhmerFont(cell.Font.Name) Then
                             ' A Khmer cell in one font and one style is left for convert_excel,
                             ' which handles it as a whole. Only cells whose characters differ go
                             ' through convertMixFormat.
-                            If Not ifSingleFormat(sCellGroup) Then
-                                convertMixFormat(sCellGroup)
+                            If Not ifSingleFormat(cell) Then
+                                convertMixFormat(cell)
                             End If
                         End If
                     End If
                     ' Each cell adds 600 / total, so the bar moves from 100 to 700 over the scan.
                     ' Example: 300 cells add 2 each.
-                    dd = dd + (600 / mycell)
-                    frmMe.PBar.Value = 100 + (dd \ 1) 'fix 600% preset x 6 parts , if decimals then should *10^(..) and WRITE VALUE%10
+                    progress = progress + (600 / cellCount)
+                    frmMe.PBar.Value = 100 + (progress \ 1) 'fix 600% preset x 6 parts , if decimals then should *10^(..) and WRITE VALUE%10
                 Next
             Next
         Next

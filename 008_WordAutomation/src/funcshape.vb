@@ -49,7 +49,7 @@ Module funcshape
         ' ConvertShape gives the shape pass the first 30 of the bar and the chart and comment pass
         ' the remaining 70.
         Dim bol As Boolean
-        Dim size As String
+        Dim newFont As String
         Dim ita As Boolean
         Try
             start(xlapp)
@@ -85,8 +85,8 @@ Module funcshape
 
                                         .TextEffect.Text = convert(.TextEffect.Text, .TextEffect.FontName)
 
-                                        size = GenerateFontName(.TextEffect.FontName)
-                                        .TextEffect.FontName = size
+                                        newFont = GenerateFontName(.TextEffect.FontName)
+                                        .TextEffect.FontName = newFont
                                         If bol = True Then
                                             .TextEffect.FontBold = True
                                         Else
@@ -134,10 +134,10 @@ Module funcshape
         ' Walks every sheet and converts Khmer-font runs in cell comments, then the chart and axis
         ' titles.
         Dim bol As Boolean
-        Dim size As String
+        Dim newFont As String
         Dim ita As Boolean
         Dim und As Boolean
-        Dim chr As Double
+        Dim newSize As Double
         Dim text As String
         Dim countcr As Integer
         Dim i As Integer
@@ -184,15 +184,15 @@ Module funcshape
                                     ' so they are taken before the rewrite.
                                     text = convert(.Shape.TextFrame.Characters(start, en).Text, CStr(.Shape.TextFrame.Characters(start, en).Font.Name))
 
-                                    size = GenerateFontName(.Shape.TextFrame.Characters(start, en).Font.Name)
-                                    chr = GenerateSize(CStr(.Shape.TextFrame.Characters(start, en).Font.Name), .Shape.TextFrame.Characters(start, en).Font.Size)
+                                    newFont = GenerateFontName(.Shape.TextFrame.Characters(start, en).Font.Name)
+                                    newSize = GenerateSize(CStr(.Shape.TextFrame.Characters(start, en).Font.Name), .Shape.TextFrame.Characters(start, en).Font.Size)
 
                                     .Shape.TextFrame.Characters(start, en).Text = text
                                     ' The run now holds the converted text, and its length can
                                     ' differ from en, so the font name and size are applied over
                                     ' text.Length characters from start.
-                                    .Shape.TextFrame.Characters(start, text.Length).Font.Name = size
-                                    .Shape.TextFrame.Characters(start, text.Length).Font.Size = chr
+                                    .Shape.TextFrame.Characters(start, text.Length).Font.Name = newFont
+                                    .Shape.TextFrame.Characters(start, text.Length).Font.Size = newSize
 
                                     format(.Shape.TextFrame.Characters(start, text.Length), bol, ita, und)
 
@@ -239,8 +239,8 @@ Module funcshape
     Public Sub Chart_Type(ByVal obj As Object, ByVal str As String)
         ' Chart_Type converts one chart element chosen by str, which must be exactly "Title",
         ' "Category", "Value" or "Serie". Any other string does nothing.
-        Dim size As String
-        Dim chr As Double
+        Dim newFont As String
+        Dim newSize As Double
         Dim start As Integer
         Dim en As Integer
         Dim text As String
@@ -257,11 +257,11 @@ Module funcshape
                             ' because convert, GenerateFontName and GenerateSize all read that old
                             ' name. The font name is therefore assigned last.
                             obj.ChartTitle.Text = convert(obj.ChartTitle.Text, obj.ChartTitle.Font.Name)
-                            size = GenerateFontName(obj.ChartTitle.Font.Name)
-                            chr = GenerateSize(obj.ChartTitle.Font.Name, obj.ChartTitle.Font.Size)
+                            newFont = GenerateFontName(obj.ChartTitle.Font.Name)
+                            newSize = GenerateSize(obj.ChartTitle.Font.Name, obj.ChartTitle.Font.Size)
 
-                            obj.ChartTitle.Font.Name = size
-                            obj.ChartTitle.Font.Size = chr
+                            obj.ChartTitle.Font.Name = newFont
+                            obj.ChartTitle.Font.Size = newSize
                         End If
                     Else
                         For start = 1 To obj.ChartTitle.Characters.Count
@@ -270,12 +270,12 @@ Module funcshape
                             If ifKhmerFont(obj.ChartTitle.Characters(start, 1).Font.Name) = True Then
                                 en = SLength(obj.ChartTitle, start)
                                 text = convert(CStr(obj.ChartTitle.Characters(start, en).text), CStr(obj.ChartTitle.Characters(start, en).Font.name))
-                                size = GenerateFontName(CStr(obj.ChartTitle.Characters(start, en).Font.Name))
-                                chr = GenerateSize(CStr(obj.ChartTitle.Characters(start, en).Font.Name), obj.ChartTitle.Characters(start, en).Font.Size)
+                                newFont = GenerateFontName(CStr(obj.ChartTitle.Characters(start, en).Font.Name))
+                                newSize = GenerateSize(CStr(obj.ChartTitle.Characters(start, en).Font.Name), obj.ChartTitle.Characters(start, en).Font.Size)
 
                                 obj.ChartTitle.Characters(start, en).text = text
-                                obj.ChartTitle.Characters(start, text.Length).Font.Name = size
-                                obj.ChartTitle.Characters(start, text.Length).Font.Size = chr
+                                obj.ChartTitle.Characters(start, text.Length).Font.Name = newFont
+                                obj.ChartTitle.Characters(start, text.Length).Font.Size = newSize
                             End If
                         Next
                     End If
@@ -292,11 +292,11 @@ Module funcshape
                         If ifKhmerFont(an.AxisTitle.Characters(1, 1).Font.Name) = True Then
                             an.AxisTitle.Text = convert(an.AxisTitle.Text, an.AxisTitle.Font.Name)
 
-                            size = GenerateFontName(an.AxisTitle.Font.Name)
-                            chr = GenerateSize(an.AxisTitle.Font.Name, an.AxisTitle.Font.Size)
+                            newFont = GenerateFontName(an.AxisTitle.Font.Name)
+                            newSize = GenerateSize(an.AxisTitle.Font.Name, an.AxisTitle.Font.Size)
 
-                            an.AxisTitle.Font.Name = size
-                            an.AxisTitle.Font.Size = chr
+                            an.AxisTitle.Font.Name = newFont
+                            an.AxisTitle.Font.Size = newSize
                         End If
                     Else
                         For start = 1 To an.AxisTitle.Characters.Count
@@ -306,12 +306,12 @@ Module funcshape
                                 en = SLength(an.AxisTitle, start)
                                 text = convert(CStr(an.AxisTitle.Characters(start, en).text), CStr(an.AxisTitle.Characters(start, en).Font.name))
 
-                                size = GenerateFontName(CStr(an.AxisTitle.Characters(start, en).Font.Name))
-                                chr = GenerateSize(CStr(an.AxisTitle.Characters(start, en).Font.Name), an.AxisTitle.Characters(start, en).Font.Size)
+                                newFont = GenerateFontName(CStr(an.AxisTitle.Characters(start, en).Font.Name))
+                                newSize = GenerateSize(CStr(an.AxisTitle.Characters(start, en).Font.Name), an.AxisTitle.Characters(start, en).Font.Size)
 
                                 an.AxisTitle.Characters(start, en).text = text
-                                an.AxisTitle.Characters(start, text.Length).Font.Name = size
-                                an.AxisTitle.Characters(start, text.Length).Font.Size = chr
+                                an.AxisTitle.Characters(start, text.Length).Font.Name = newFont
+                                an.AxisTitle.Characters(start, text.Length).Font.Size = newSize
                             End If
                         Next
                     End If
@@ -328,11 +328,11 @@ Module funcshape
 
                             an.AxisTitle.Text = convert(an.AxisTitle.Text, an.AxisTitle.Font.Name)
 
-                            size = GenerateFontName(an.AxisTitle.Font.Name)
-                            chr = GenerateSize(an.AxisTitle.Font.Name, an.AxisTitle.Font.Size)
+                            newFont = GenerateFontName(an.AxisTitle.Font.Name)
+                            newSize = GenerateSize(an.AxisTitle.Font.Name, an.AxisTitle.Font.Size)
 
-                            an.AxisTitle.Font.Name = size
-                            an.AxisTitle.Font.Size = chr
+                            an.AxisTitle.Font.Name = newFont
+                            an.AxisTitle.Font.Size = newSize
                         End If
                     Else
                         For start = 1 To an.AxisTitle.Characters.Count
@@ -342,12 +342,12 @@ Module funcshape
                                 en = SLength(an.AxisTitle, start)
                                 text = convert(CStr(an.AxisTitle.Characters(start, en).text), CStr(an.AxisTitle.Characters(start, en).Font.name))
 
-                                size = GenerateFontName(CStr(an.AxisTitle.Characters(start, en).Font.Name))
-                                chr = GenerateSize(CStr(an.AxisTitle.Characters(start, en).Font.Name), an.AxisTitle.Characters(start, en).Font.Size)
+                                newFont = GenerateFontName(CStr(an.AxisTitle.Characters(start, en).Font.Name))
+                                newSize = GenerateSize(CStr(an.AxisTitle.Characters(start, en).Font.Name), an.AxisTitle.Characters(start, en).Font.Size)
 
                                 an.AxisTitle.Characters(start, en).text = text
-                                an.AxisTitle.Characters(start, text.Length).Font.Name = size
-                                an.AxisTitle.Characters(start, text.Length).Font.Size = chr
+                                an.AxisTitle.Characters(start, text.Length).Font.Name = newFont
+                                an.AxisTitle.Characters(start, text.Length).Font.Size = newSize
                             End If
                         Next
                     End If
@@ -363,12 +363,12 @@ Module funcshape
                         If ifKhmerFont(an.AxisTitle.Characters(1, 1).Font.Name) = True Then
 
                             an.AxisTitle.Text = convert(an.AxisTitle.Text, an.AxisTitle.Font.Name)
-                            size = GenerateFontName(an.AxisTitle.Font.Name)
+                            newFont = GenerateFontName(an.AxisTitle.Font.Name)
 
-                            chr = GenerateSize(an.AxisTitle.Font.Name, an.AxisTitle.Font.Size)
+                            newSize = GenerateSize(an.AxisTitle.Font.Name, an.AxisTitle.Font.Size)
 
-                            an.AxisTitle.Font.Name = size
-                            an.AxisTitle.Font.Size = chr
+                            an.AxisTitle.Font.Name = newFont
+                            an.AxisTitle.Font.Size = newSize
                         End If
                     Else
                         For start = 1 To an.AxisTitle.Characters.Count
@@ -378,12 +378,12 @@ Module funcshape
                                 en = SLength(an.AxisTitle, start)
                                 text = convert(CStr(an.AxisTitle.Characters(start, en).text), CStr(an.AxisTitle.Characters(start, en).Font.name))
 
-                                size = GenerateFontName(CStr(an.AxisTitle.Characters(start, en).Font.Name))
-                                chr = GenerateSize(CStr(an.AxisTitle.Characters(start, en).Font.Name), an.AxisTitle.Characters(start, en).Font.Size)
+                                newFont = GenerateFontName(CStr(an.AxisTitle.Characters(start, en).Font.Name))
+                                newSize = GenerateSize(CStr(an.AxisTitle.Characters(start, en).Font.Name), an.AxisTitle.Characters(start, en).Font.Size)
 
                                 an.AxisTitle.Characters(start, en).text = text
-                                an.AxisTitle.Characters(start, text.Length).Font.Name = size
-                                an.AxisTitle.Characters(start, text.Length).Font.Size = chr
+                                an.AxisTitle.Characters(start, text.Length).Font.Name = newFont
+                                an.AxisTitle.Characters(start, text.Length).Font.Size = newSize
 
                             End If
                         Next
@@ -402,8 +402,8 @@ Module funcshape
     Public Sub Use_Shape(ByVal type As Object)
         On Error Resume Next
         Dim bol As Boolean
-        Dim size As String
-        Dim chr As Double
+        Dim newFont As String
+        Dim newSize As Double
         Dim start As Integer
         Dim ita As Boolean
         Dim col As String
@@ -439,11 +439,11 @@ Module funcshape
                             End If
                             .TextFrame.Characters.Text = convert(.TextFrame.Characters.Text, .TextFrame.Characters.Font.Name)
 
-                            size = GenerateFontName(.TextFrame.Characters.Font.Name)
-                            chr = GenerateSize(.TextFrame.Characters.Font.Name, .TextFrame.Characters.Font.Size)
+                            newFont = GenerateFontName(.TextFrame.Characters.Font.Name)
+                            newSize = GenerateSize(.TextFrame.Characters.Font.Name, .TextFrame.Characters.Font.Size)
 
-                            .TextFrame.Characters.Font.Name = size
-                            .TextFrame.Characters.Font.Size = chr
+                            .TextFrame.Characters.Font.Name = newFont
+                            .TextFrame.Characters.Font.Size = newSize
 
                             format(.TextFrame.Characters, bol, ita, und)
 
@@ -476,12 +476,12 @@ Module funcshape
 
                                 content = convert(.TextFrame.Characters(start, en).Text, .TextFrame.Characters(start, en).Font.Name)
 
-                                size = GenerateFontName(.TextFrame.Characters(start, en).Font.Name)
-                                chr = GenerateSize(.TextFrame.Characters(start, en).Font.Name, .TextFrame.Characters(start, en).Font.Size)
+                                newFont = GenerateFontName(.TextFrame.Characters(start, en).Font.Name)
+                                newSize = GenerateSize(.TextFrame.Characters(start, en).Font.Name, .TextFrame.Characters(start, en).Font.Size)
 
                                 .TextFrame.Characters(start, en).Text = content
-                                .TextFrame.Characters(start, content.Length).Font.Name = size
-                                .TextFrame.Characters(start, content.Length).Font.Size = chr
+                                .TextFrame.Characters(start, content.Length).Font.Name = newFont
+                                .TextFrame.Characters(start, content.Length).Font.Size = newSize
                                 format(.TextFrame.Characters(start, content.Length), bol, ita, und)
 
                                 formatColor(.TextFrame.Characters(start, content.Length), col)
