@@ -94,17 +94,17 @@ Public Class Form1
             wdoc.Close()
             wapp.Quit()
 
-            Dim fl As System.IO.StreamReader
-            Dim strings As String
+            Dim reader As System.IO.StreamReader
+            Dim body As String
 
-            fl = New System.IO.StreamReader(FName)
-            strings = fl.ReadToEnd()
-            fl.Close()
+            reader = New System.IO.StreamReader(FName)
+            body = reader.ReadToEnd()
+            reader.Close()
 
             Try
                 ' Only the first selected item gets the new body. If nothing is selected, Item(1)
                 ' throws, and the catch reports it and ends the program.
-                olsel.Item(1).htmlbody = strings
+                olsel.Item(1).htmlbody = body
                 olsel.Item(1).save()
                 Kill("c:\Temp\temp.htm")
                 ' When Word saves HTML it puts supporting files in a "temp_files" folder beside

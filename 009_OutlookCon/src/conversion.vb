@@ -37,7 +37,7 @@ Module conversion
     Dim frm As Form1
 
     'Global Function subs-------------------------
-    Sub initail()
+    Sub initial()
         ' Builds a fresh converter and reloads the font table on every conversion.
         skip = False
         cc = New ConversionAssembly.ConversionController
@@ -505,9 +505,9 @@ Module conversion
     Sub convert(ByRef wdoc As Microsoft.Office.Interop.Word.Document)
 
         On Error Resume Next
-        ' A cancel left over from an earlier run is cleared; initail clears skip again.
+        ' A cancel left over from an earlier run is cleared; initial clears skip again.
         skip = False
-        initail()
+        initial()
         conversion.wdoc = wdoc
 
 
@@ -533,20 +533,20 @@ Module conversion
     ''' Maps a legacy font name to its Unicode font and size factor, which it leaves in Unicodefont
     ''' and UnicodeSize for the caller. It returns True only for the names listed below. Any other
     ''' name, or a failure reading the font, returns False and leaves both fields unchanged. These
-    ''' entries must stay in step with the FN, ChFN and Newsize table in initail.
+    ''' entries must stay in step with the FN, ChFN and Newsize table in initial.
     ''' </summary>
-    Function fontsearch(ByVal wdocs As Object, ByVal WordCase As Boolean) As Boolean
+    Function fontsearch(ByVal run As Object, ByVal isRange As Boolean) As Boolean
 
 
         Try
             System.Windows.Forms.Application.DoEvents()
             Dim wrngfont As String
-            ' WordCase True reads a Word range's Font.Name; False reads the FontName of a text
+            ' isRange True reads a Word range's Font.Name; False reads the FontName of a text
             ' effect such as an inline shape's.
-            If WordCase = True Then
-                wrngfont = wdocs.Font.Name
+            If isRange = True Then
+                wrngfont = run.Font.Name
             Else
-                wrngfont = wdocs.FontName
+                wrngfont = run.FontName
             End If
 
             ' Matching is on the exact font name; a name missing from this list is never converted
@@ -1287,7 +1287,7 @@ Module conversion
             ' FindingConvert matches on font name alone. If it ran first it would also take those
             ' runs, converting and scaling them, and they would never get the fixed 12pt size
             ' below.
-            SupperScript(wdoc, FN(k), ChFN(k), Newsize(k))
+            SuperScript(wdoc, FN(k), ChFN(k), Newsize(k))
             SubScript(wdoc, FN(k), ChFN(k), Newsize(k))
             FindingConvert(wdoc, FN(k), ChFN(k), Newsize(k))
 
@@ -1299,8 +1299,6 @@ Module conversion
         ' With On Error Resume Next, a failing Word call never ends the loop. Only a failed
         ' search, a repeated match, the target-font check or skip stop it.
         On Error Resume Next
-        Dim ChFont As Boolean
-        Dim ConvFont As Boolean
         Dim rngFind As Object
         rngFind = wrng.Find()
 
@@ -1345,8 +1343,7 @@ Module conversion
 
             ' The range text is checked for Nothing first, so a range without readable text is
             ' left untouched.
-            ChFont = Not wrng.Text Is Nothing
-            If ChFont = True Then
+            If wrng.Text IsNot Nothing Then
                 ' A run that is only a paragraph mark or a single space gets the new font and
                 ' scaled size, but its text is not passed through strconvert.
                 If wrng.text = Chr(13) Or wrng.text = " " Then
@@ -1357,8 +1354,7 @@ Module conversion
                     ' new font and scaled size on its own range, separately from the text
                     ' conversion below.
                     If wrng.Characters.Last.Text = Chr(13) Then
-                        ConvFont = Not wdoc.Range.Text Is Nothing
-                        If ConvFont = True Then
+                        If wdoc.Range.Text IsNot Nothing Then
                             wrng.Characters.Last.Font.Name = ChangeToFont
                             wrng.Characters.Last.Font.Size = wrng.Font.Size * ChangeToSize
                             wdoc.Range.SetRange(findStart, findEnd)
@@ -1413,23 +1409,23 @@ Module conversion
 
         ' Puts a space before and after each hyperlink and each table of contents, and formats
         ' that space in Khmer Kep.
-        Dim uinput As Microsoft.Office.Interop.Word.Hyperlink
+        Dim link As Microsoft.Office.Interop.Word.Hyperlink
         If wdoc.Hyperlinks.Count Then
 
-            For Each uinput In wdoc.Hyperlinks
+            For Each link In wdoc.Hyperlinks
 
                 ' Inserting at a collapsed range adds the space; the one-character range on the
                 ' next line then selects that new space.
-                wdoc.Range(uinput.Range.Start, uinput.Range.Start).Text = " "
-                wdoc.Range(uinput.Range.Start, uinput.Range.Start + 1).Font.Name = "Khmer Kep"
+                wdoc.Range(link.Range.Start, link.Range.Start).Text = " "
+                wdoc.Range(link.Range.Start, link.Range.Start + 1).Font.Name = "Khmer Kep"
 
                 ' The hyperlink's End is read again after the first insertion, so the trailing
                 ' space goes after the current end.
-                wdoc.Range(uinput.Range.End, uinput.Range.End).Text = " "
-                wdoc.Range(uinput.Range.End - 1, uinput.Range.End).Font.Name = "Khmer Kep"
+                wdoc.Range(link.Range.End, link.Range.End).Text = " "
+                wdoc.Range(link.Range.End - 1, link.Range.End).Font.Name = "Khmer Kep"
 
 
-            Next uinput
+            Next link
         End If
 
 
@@ -1447,12 +1443,12 @@ Module conversion
             Next
         End If
     End Sub
-    'Finding Supper Script start----------------------------------------------------------------------------------
-    Sub SupperScript(ByVal wrng As Object, ByVal strfont As String, ByVal ChangeToFont As String, ByVal ChangeToSize As Double)
+    'Finding Super Script start----------------------------------------------------------------------------------
+    Sub SuperScript(ByVal wrng As Object, ByVal strfont As String, ByVal ChangeToFont As String, ByVal ChangeToSize As Double)
         On Error Resume Next
 
-        Dim rngSupEvent As Object
-        rngSupEvent = wrng.Find
+        Dim rngSup As Object
+        rngSup = wrng.Find
 
         Do
             If skip = True Then
@@ -1460,14 +1456,14 @@ Module conversion
             End If
 
             System.Windows.Forms.Application.DoEvents()
-            rngSupEvent.ClearFormatting()
-            rngSupEvent.format = True
-            rngSupEvent.font.Superscript = True
-            rngSupEvent.Font.Name = strfont
-            rngSupEvent.Wrap = Word.WdFindWrap.wdFindContinue
-            rngSupEvent.Execute(FindText:="", Forward:=True)
-            rngSupEvent.format = False
-            If rngSupEvent.Found <> True Then
+            rngSup.ClearFormatting()
+            rngSup.format = True
+            rngSup.font.Superscript = True
+            rngSup.Font.Name = strfont
+            rngSup.Wrap = Word.WdFindWrap.wdFindContinue
+            rngSup.Execute(FindText:="", Forward:=True)
+            rngSup.format = False
+            If rngSup.Found <> True Then
                 Exit Do
             End If
 
@@ -1500,11 +1496,11 @@ Module conversion
                 wrng.font.name = ChangeToFont
                 wrng.font.size = 12
             End If
-        Loop While rngSupEvent.Found = True
+        Loop While rngSup.Found = True
 
-        rngSupEvent = Nothing
+        rngSup = Nothing
     End Sub
-    'Supper script end -----------------------------------------------------------
+    'Super script end -----------------------------------------------------------
     Sub SubScript(ByVal wrng As Object, ByVal strfont As String, ByVal ChangeToFont As String, ByVal ChangeToSize As Double)
         On Error Resume Next
 
@@ -1521,7 +1517,7 @@ Module conversion
             rngSub.Font.Name = strfont
             rngSub.font.Subscript = True
 
-            ' Like FindingConvert and SupperScript, this search uses wdFindContinue. The repeated-bounds
+            ' Like FindingConvert and SuperScript, this search uses wdFindContinue. The repeated-bounds
             ' check and the target-font check are what end the loop once a match comes round again.
             rngSub.Wrap = Word.WdFindWrap.wdFindContinue
             rngSub.Execute(FindText:="", Forward:=True)
@@ -1651,20 +1647,20 @@ Module conversion
 
         Return output.sentence
     End Function
-    Sub ShapeSearch(ByVal wshape As Microsoft.Office.Interop.Word.Document)
+    Sub ShapeSearch(ByVal wdoc As Microsoft.Office.Interop.Word.Document)
         On Error Resume Next
 
-        If wshape.Shapes.Count >= 1 Then
+        If wdoc.Shapes.Count >= 1 Then
             System.Windows.Forms.Application.DoEvents()
-            Dim wshapes As Object
-            For Each wshapes In wshape.Shapes
+            Dim shape As Object
+            For Each shape In wdoc.Shapes
                 System.Windows.Forms.Application.DoEvents()
                 ' A cancel stops before the next shape; the shapes already converted stay
                 ' converted.
                 If skip = True Then
                     Exit For
                 End If
-                ShapeConvert(wshapes)
+                ShapeConvert(shape)
             Next
 
         End If
