@@ -259,7 +259,7 @@ Public Class Form1
                 ' Any exception in the sequence above ends the process through End, after the COM
                 ' references are dropped. The completed or aborted message below is then never
                 ' shown.
-                MsgBox("Active document is closed or crupted," & vbCrLf & "Please try again.", 16)
+                MsgBox("Active document is closed or crupted," & vbCrLf & "Please try again.", MsgBoxStyle.Critical)
                 wapp = Nothing
                 wdoc = Nothing
                 wrng = Nothing
@@ -273,12 +273,12 @@ Public Class Form1
             ' skip may have been set by a Stop click during the run. The partly converted copy
             ' then becomes the source path, so the next Convert click works on that copy.
             If skip Then
-                MsgBox("Conversion aborted.", 48)
+                MsgBox("Conversion aborted.", MsgBoxStyle.Exclamation)
                 txtBrowse.Text = txtSaveAs.Text
             Else
                 txtBrowse.Text = ""
                 txtSaveAs.Text = ""
-                MsgBox("Conversion completed.", 64)
+                MsgBox("Conversion completed.", MsgBoxStyle.Information)
             End If
         End If
     End Sub
@@ -324,21 +324,21 @@ Public Class Form1
 
             If Len(Trim(txtBrowse.Text)) = 0 Then
                 btnBrowse.Focus()
-                MsgBox("There is no document to convert," & vbCrLf & "Please browse the document to convert", 48)
+                MsgBox("There is no document to convert," & vbCrLf & "Please browse the document to convert", MsgBoxStyle.Exclamation)
                 btnConvert.Text = "Convert to Unicode"
                 Exit Sub
             End If
 
             If Len(Trim(txtSaveAs.Text)) = 0 Then
                 btnSaveAs.Focus()
-                MsgBox("PLease select the path to save the converted document.", 48)
+                MsgBox("PLease select the path to save the converted document.", MsgBoxStyle.Exclamation)
                 btnConvert.Text = "Convert to Unicode"
                 Exit Sub
             End If
 
 
             If File.Exists(txtSaveAs.Text) Then
-                If MsgBox("The file [" + txtSaveAs.Text + "] is already exits" + vbCrLf + "Do you want to overwrite?", 68) = vbNo Then
+                If MsgBox("The file [" + txtSaveAs.Text + "] is already exits" + vbCrLf + "Do you want to overwrite?", MsgBoxStyle.YesNo + MsgBoxStyle.Information) = vbNo Then
 
                     txtSaveAs.Text = ""
                     Exit Sub
@@ -432,7 +432,7 @@ Public Class Form1
                 wdoc.Save()
 
             Catch ex As Exception
-                MsgBox(ex.Message, 16)
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
             End Try
             ' The UI is reset whether or not the run succeeded, after the Catch above reports a failure.
             btnConvert.Text = "Convert to Unicode"
@@ -467,7 +467,7 @@ Public Class Form1
             ' A document with unsaved changes is not offered, because SaveAs to the new name would
             ' write out edits the user has not saved.
             If wdoc.Saved = False Then
-                MsgBox("The active document [" + wdoc.FullName + "]" + vbCrLf + "is not saved." + vbCrLf + "Please save your document before converting.", 64)
+                MsgBox("The active document [" + wdoc.FullName + "]" + vbCrLf + "is not saved." + vbCrLf + "Please save your document before converting.", MsgBoxStyle.Information)
                 txtBrowse.Text = ""
                 txtSaveAs.Text = ""
                 OFName = txtSaveAs.Text
